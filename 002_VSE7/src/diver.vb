@@ -1,0 +1,10 @@
+Imports System.Windows.Forms
+Imports System.Drawing
+Imports System.Drawing.Image
+Public Class diver
+
+    Private Sub diver_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+        ' Stretches the skin's separator.png to full height, inset 10 pixels, 40 narrower.
+        e.Graphics.DrawImage(Bitmap.FromFile(My.Forms.menu_form.skinpath & "\separator.png"), 10, 0, Me.Width - 40, Me.Height)
+    End Sub
+End Class

@@ -1,0 +1,218 @@
+Imports System.Drawing.Drawing2D
+Imports CSharpFilters
+Imports System.Runtime.InteropServices
+
+
+
+Public Class icon_form
+
+
+    Dim f As New BitmapFilter
+    Public firstrun As Boolean = True
+
+    Public Function GetUserImage() As Image
+        ' Keeps the first three characters of the system folder path, such as "C:\", as the root
+        ' for the account picture path.
+        Dim user_sys As String = Environment.GetFolderPath(Environment.SpecialFolder.System).Substring(0, 3)
+        Dim user_img_path As String = user_sys & "Documents and settings\All users\Application Data\Microsoft\User Account Pictures\" & Environment.UserName & ".bmp"
+        Dim userimage As Image
+
+        ' Lookup order is the shared account picture, then a copy in the temp folder, then the
+        ' skin's usertitle.bmp. An error from that last file is not caught here and reaches the
+        ' caller.
+        Try
+            userimage = Image.FromFile(user_img_path)
+        Catch ex As Exception
+            Try
+                userimage = Image.FromFile(My.Computer.FileSystem.SpecialDirectories.Temp & "\" & Environment.UserName & ".bmp")
+            Catch ex2 As Exception
+                userimage = Image.FromFile(menu_form.skinpath & "\usertitle.bmp")
+            End Try
+        End Try
+
+        Return userimage
+    End Function
+
+    Private Sub icon_form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        Me.Size = New Size(64, 64)
+
+        Dim original2 As Image
+        original2 = ICapture.Window(Me.Handle)
+
+       
+
+        Me.BackgroundImage = CType(ICapture.Window(Me.Handle), System.Drawing.Image)
+
+        Dim check As Boolean
+
+        ' GaussianBlur is called nine times on original2 with weight 4. Invalidate runs only when
+        ' a call reports success, and original2 is the final background.
+        check = BitmapFilter.GaussianBlur(original2, 4)
+        If check Then
+            Me.Invalidate()
+        End If
+        Me.BackgroundImage = original2
+
+        check = BitmapFilter.GaussianBlur(original2, 4)
+        If check Then
+            Me.Invalidate()
+        End If
+        Me.BackgroundImage = original2
+
+        check = BitmapFilter.GaussianBlur(original2, 4)
+        If check Then
+            Me.Invalidate()
+        End If
+        check = BitmapFilter.GaussianBlur(original2, 4)
+        If check Then
+            Me.Invalidate()
+        End If
+        Me.BackgroundImage = original2
+
+        check = BitmapFilter.GaussianBlur(original2, 4)
+        If check Then
+            Me.Invalidate()
+        End If
+        Me.BackgroundImage = original2
+
+        check = BitmapFilter.GaussianBlur(original2, 4)
+        If check Then
+            Me.Invalidate()
+        End If
+        Me.BackgroundImage = original2
+
+        check = BitmapFilter.GaussianBlur(original2, 4)
+        If check Then
+            Me.Invalidate()
+        End If
+        Me.BackgroundImage = original2
+
+        check = BitmapFilter.GaussianBlur(original2, 4)
+        If check Then
+            Me.Invalidate()
+        End If
+        Me.BackgroundImage = original2
+
+        check = BitmapFilter.GaussianBlur(original2, 4)
+        If check Then
+            Me.Invalidate()
+        End If
+        Me.BackgroundImage = original2
+
+    End Sub
+
+    Private Sub icon_form_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
+        ' Account settings open only when no menu entry is hovered. Otherwise a click does nothing
+        ' here.
+        If menu_form.user_hovered = False And menu_form.doc_hovered = False And menu_form.kepek_hovered = False And _
+            menu_form.music_hovered = False And menu_form.games_hovered = False And menu_form.rec_hovered = False And _
+            menu_form.comp_hovered = False And menu_form.net_hovered = False And menu_form.connect_hovered = False And _
+            menu_form.ctrl_hovered = False And menu_form.printers_hovered = False And menu_form.help_hovered = False And _
+            menu_form.run_hovered = False Then
+            ' With Wait set to False, Shell returns at once.
+            Shell("rundll32.exe shell32.dll,Control_RunDLL nusrmgr.cpl", vbNormalFocus, False)
+        End If
+      
+    End Sub
+
+    Private Sub icon_form_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+        Dim myImage As Drawing.Image = menu_form.BackgroundImage
+
+        ' Copies the 64x39 region at x=301, y=2 of the menu's background into a 64x40 bitmap,
+        ' which is drawn from row 25 down. The tile's lower part then matches the menu behind it.
+        Dim area As New Rectangle(301, 2, 64, 39)
+        Dim sized As New Size(64, 40)
+        Dim bm As New System.Drawing.Bitmap(sized.Width, sized.Height)
+        Dim g As Graphics
+
+        g = System.Drawing.Graphics.FromImage(bm)
+        g.DrawImage(myImage, 0, 0, area, GraphicsUnit.Pixel)
+
+        e.Graphics.DrawImage(bm, 0, 25, 64, 40)
+
+        ' This overlay starts at row 24, one row above the copied strip, and is 41 rows tall.
+        e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\iconbg.png"), 0, 24, Me.Width, 41)
+
+        ' This must list the same hovered flags as the click handler. A new menu entry needs its
+        ' flag added in both places.
+        If menu_form.user_hovered = False And menu_form.doc_hovered = False And menu_form.kepek_hovered = False And _
+            menu_form.music_hovered = False And menu_form.games_hovered = False And menu_form.rec_hovered = False And _
+            menu_form.comp_hovered = False And menu_form.net_hovered = False And menu_form.connect_hovered = False And _
+            menu_form.ctrl_hovered = False And menu_form.printers_hovered = False And menu_form.help_hovered = False And _
+            menu_form.run_hovered = False Then
+
+            ' The picture is inset 5 pixels on each side. On the 64x64 tile it fills 54x54 at
+            ' (5,5), and the frame is then drawn over the whole tile.
+            e.Graphics.DrawImage(GetUserImage(), 5, 5, Me.Width - 10, Me.Height - 10)
+
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\userframe.png"), 0, 0, Me.Width, Me.Height)
+        End If
+
+       
+        ' These checks are independent. If several flags are true at once, each image is drawn
+        ' over the previous one, so the last true flag in this order shows on top.
+        If menu_form.user_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\userfolder.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.doc_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\my_documents.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.kepek_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\my_pictures.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.music_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\my_music.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.games_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\games.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.rec_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\recent_items.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.comp_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\my_computer.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.net_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\network.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.connect_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\connectto.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.ctrl_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\controlpanel.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.printers_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\printers.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.help_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\help.png"), 0, 0, Me.Width, Me.Height)
+        End If
+        If menu_form.run_hovered = True Then
+            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\run.png"), 0, 0, Me.Width, Me.Height)
+        End If
+
+      
+
+    End Sub
+ 
+    ''' <summary>
+    ''' When hidden, focus goes back to the menu.
+    ''' </summary>
+    Private Sub icon_form_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
+        If Me.Visible = False Then
+            menu_form.Focus()
+            menu_form.Activate()
+            Me.Invalidate()
+            ' Opacity is 0 only while the capture is taken and is restored right after.
+            Me.Opacity = 0
+            Dim original3 As Image = ICapture.Window(Me.Handle)
+            Me.Opacity = 1
+            Me.BackgroundImage = original3
+        Else
+            Me.Invalidate()
+        End If
+
+    End Sub
+
+End Class

@@ -13,7 +13,7 @@ Public Class Form1
             My.Application.DoEvents()
 
             For Each foundFile As String In My.Computer.FileSystem.GetFiles( _
-            My.Application.Info.DirectoryPath + "\Temp")
+            My.Application.Info.DirectoryPath + "\temp")
 
                 Dim deconstruct_test As New System.IO.FileInfo(foundFile)
                 My.Computer.FileSystem.CopyFile(foundFile, My.Application.Info.DirectoryPath + "\" + deconstruct_test.Name, True)

@@ -41,7 +41,7 @@ Public Class ExecludedWindow : Implements IDisposable
     End Sub
 
     Public Function ClassContains(ByVal hWndClassName As String) As Boolean
-        For Each ClassName As String In Me.ClassNames
+        For Each ClassName As String In Me.ClassNames.Split(",")
             If ClassName = String.Empty Or ClassName = hWndClassName Then Return True
         Next
         Return False

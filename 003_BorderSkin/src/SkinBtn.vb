@@ -6,6 +6,19 @@ Public Class SkinBtn
     Public HitRect As Rectangle
 	Public PressedState As Boolean
 	''' <summary>
+	''' The image's INI section is its file name without extension, e.g. MIN-BUTTON for
+	''' Min-Button.png. The file holds both window states of two frames each, or of three with
+	''' 3State.
+	''' </summary>
+	Public Sub New(ByVal ImageFile As String, ByVal ThemeFile As IniFile)
+		MyBase.New(ImageFile, If(Globals.GetPressedState(ThemeFile, IO.Path.GetFileNameWithoutExtension(ImageFile).ToUpper), 6, 4))
+		Dim Section As String = IO.Path.GetFileNameWithoutExtension(ImageFile).ToUpper
+		Info = New SkinItem(ThemeFile, Section)
+		PressedState = Globals.GetPressedState(ThemeFile, Section)
+		Dim Values As String() = ThemeFile.GetString(Section, "Rect", "0,0,0,0").Split(",")
+		HitRect = New Rectangle(Values(0), Values(1), Values(2), Values(3))
+	End Sub
+	''' <summary>
 	''' Each window state holds two button frames, or three when PressedState is set, so offset =
 	''' GetState * count + Height * ButtonState. For example, Height 20, state 1, button 1 and two
 	''' frames give 60.

@@ -5,6 +5,20 @@ Public Class SkinBuffer
     Public VBuffer As BlurBuffer
     Public HBuffer As BlurBuffer
     Public pBlend As WinAPI.BlendFunction
+    ''' <summary>
+    ''' A memory DC with a screen-sized bitmap, made the way BSSkin makes its reflection surface,
+    ''' and the blur buffers of the top's height and the left side's width.
+    ''' </summary>
+    Public Sub New(ByVal TopHeight As Integer, ByVal LeftWidth As Integer)
+        Dim hDC As IntPtr = WinAPI.GetDC(IntPtr.Zero)
+        HBitmap = WinAPI.CreateCompatibleBitmap(hDC, Screen.PrimaryScreen.Bounds.Width, Screen.PrimaryScreen.Bounds.Height)
+        DC = WinAPI.CreateCompatibleDC(hDC)
+        WinAPI.SelectObject(DC, HBitmap)
+        WinAPI.ReleaseDC(IntPtr.Zero, hDC)
+        pBlend = New WinAPI.BlendFunction(0, 0, 255, WinAPI.AlphaFormatFlags.Alpha)
+        VBuffer = New BlurBuffer(DC, Screen.PrimaryScreen.Bounds.Width, TopHeight)
+        HBuffer = New BlurBuffer(DC, LeftWidth, Screen.PrimaryScreen.Bounds.Height)
+    End Sub
     Public Sub DrawPart(ByRef Img As SkinImg, ByVal State As ImgState, ByRef Block As Size)
         DrawPart(Img, Img.GetState(State), New Rectangle(0, 0, Block.Width, Block.Height))
     End Sub

@@ -27,7 +27,7 @@ Public Class SkinFont
         MaxBrush = New SolidBrush(Color.FromArgb(Values(3), Values(0), Values(1), Values(2)))
     End Sub
 
-    Default Public ReadOnly Property Brush(ByVal Maximized As Boolean) As SolidBrush
+    Public ReadOnly Property ForeColor(ByVal Maximized As Boolean) As SolidBrush
         Get
             If Maximized Then
                 Return MaxBrush

@@ -12,7 +12,7 @@ Public Class SkinIcon
     ''' <summary>
     ''' Aligns using the icon width as the object width.
     ''' </summary>
-    Default Public ReadOnly Property X(ByVal TotalWidth As Integer, ByVal Maximized As Boolean) As Integer
+    Default Public Overloads ReadOnly Property X(ByVal TotalWidth As Integer, ByVal Maximized As Boolean) As Integer
         Get
             Return MyBase.X(TotalWidth, Width, Maximized)
         End Get

@@ -97,7 +97,7 @@ Public Class TopBorder
                     WinAPI.SendMessageTimeout(hWndParent, WinAPI.WM_SYSCOMMAND, New IntPtr(WinAPI.SC_CLOSE), IntPtr.Zero, WinAPI.SendMessageTimeOutFlags.SMTO_NORMAL, 0, IntPtr.Zero)           'Send MessageClose
                 ' Reuses the caption double-click, so the parent's own handling toggles maximize
                 ' and restore.
-                Case Globals.BtnTest.Max, Globals.BtnTest.Restore     'Max/Restore Btn
+                Case Globals.BtnTest.Max, Globals.BtnTest.Res     'Max/Restore Btn
                     MouseDblClick()                                                         'Launch MouseDblClick
                 Case Globals.BtnTest.Help           'Help Btn
                     WinAPI.SendMessageTimeout(hWndParent, WinAPI.WM_SYSCOMMAND, New IntPtr(&HF180), IntPtr.Zero, WinAPI.SendMessageTimeOutFlags.SMTO_NORMAL, 0, IntPtr.Zero)                   'Send MessageContextHelp
@@ -117,9 +117,9 @@ Public Class TopBorder
                     If (Pos.Left < 0) Then Pos.Left = 0
                     If (Pos.Top < 0) Then Pos.Top = 0
                     WinAPI.SendMessageTimeout(hWndParent, &H313, IntPtr.Zero, WinAPI.MakeDWord(Pos.Left, Pos.Top), WinAPI.SendMessageTimeOutFlags.SMTO_NORMAL, 0, IntPtr.Zero)
-                Case Globals.BtnTest.Back           'Back
+                Case Globals.BtnTest.NavBack           'Back
                     RaiseEvent HotKey(Keys.BrowserBack)
-                Case Globals.BtnTest.Forward        'Forward
+                Case Globals.BtnTest.NavFore        'Forward
                     RaiseEvent HotKey(Keys.BrowserForward)
                 Case Else
             End Select

@@ -42,8 +42,8 @@ Imports System.Runtime.InteropServices
 
 	Private Declare Auto Function WritePrivateProfileString Lib "kernel32.dll" (
 		ByVal lpApplicationName As String,
-		ByVal lpKeyName As String,
-		ByVal lpString As String,
+		<MarshalAs(UnmanagedType.LPTStr)> ByVal lpKeyName As String,
+		<MarshalAs(UnmanagedType.LPTStr)> ByVal lpString As String,
 		ByVal lpFileName As String) As Boolean
 
 	Private Declare Auto Function GetPrivateProfileInt Lib "kernel32.dll" (

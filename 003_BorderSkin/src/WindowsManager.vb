@@ -264,7 +264,7 @@ Public Class WindowsManager
             MessageBox.Show("This not a valid TrueTransparncey Skin")
             Exit Sub
         End If
-        Call TTSkinConvertor.Convert(fl.SelectedPath, IO.Path.Combine("themes\", IO.Path.GetFileName(fl.SelectedPath)))
+        Call TTSkinConvertor.Convert(fl.SelectedPath, IO.Path.Combine("Themes\", IO.Path.GetFileName(fl.SelectedPath)))
         RefreshSkinItems()
     End Sub
     Private Sub BlurValueItem_MouseEnter() Handles BlurValueItem.MouseEnter

@@ -10,17 +10,17 @@ Imports ApplicationRater
 ''' coordinates.
 ''' </summary>
 Public Class menu_form
-    Public iconform As icon_form
-    Public skinpath As String
+    Public iconform As icon_form = My.Forms.icon_form
+    Public skinpath As String = My.Application.Info.DirectoryPath & "\skin"
 #Region "Declarations"
-    Dim username As String
+    Dim username As String = Environment.UserName
     Dim f As CSharpFilters.BitmapFilter
-    Private userrect, docrect, keprect, musicrect, gamesrect, recitems, comprect, netrect, connectrect, ctrlrect, printersrect, helprect, runrect As Rectangle
+    Private userrect As New Rectangle(265, 52, 135, 34), docrect As New Rectangle(265, 85, 135, 34), keprect As New Rectangle(265, 119, 135, 34), musicrect As New Rectangle(265, 151, 135, 34), gamesrect As New Rectangle(265, 184, 135, 34), recitems As New Rectangle(265, 225, 135, 34), comprect As New Rectangle(265, 258, 135, 34), netrect As New Rectangle(265, 291, 135, 34), connectrect As New Rectangle(265, 324, 135, 34), ctrlrect As New Rectangle(265, 372, 135, 34), printersrect As New Rectangle(265, 405, 135, 34), helprect As New Rectangle(265, 440, 135, 34), runrect As New Rectangle(265, 472, 135, 34)
     Public user_hovered, doc_hovered, kepek_hovered, music_hovered, games_hovered, rec_hovered, comp_hovered, net_hovered, connect_hovered, ctrl_hovered, printers_hovered, help_hovered, run_hovered As Boolean
-    Public AllProgPath As String
+    Public AllProgPath As String = My.Application.Info.DirectoryPath & "\All Programs"
     Private sh_hovered, lock_hovered, arrow_hovered As Boolean
-    Dim shrect, lockrect, arrowrect As Rectangle
-    Dim allprogrect As Rectangle
+    Dim shrect As New Rectangle(265, 513, 54, 26), lockrect As New Rectangle(319, 513, 54, 26), arrowrect As New Rectangle(372, 513, 24, 26)
+    Dim allprogrect As New Rectangle(12, 478, 244, 26)
     Dim allproghovered As Boolean
     Dim allprogfunction As String
     Dim issearching As Boolean
@@ -39,7 +39,7 @@ Public Class menu_form
     ''' Holds the trimmed paths of pinned programs, 1-based. It must be created before
     ''' GetPinnedProgs runs.
     ''' </summary>
-    Public PinnedProgs As Collection
+    Public PinnedProgs As New Collection
     Private sourcebm As Image
     Public alloc As String
     Public iform_vis As Boolean
@@ -48,7 +48,7 @@ Public Class menu_form
     ''' Result lists for programs, documents and favourites. Each is filled on its worker thread and
     ''' read on the UI thread in the AccessControl methods.
     ''' </summary>
-    Dim coll, dcoll, favcoll As Collection
+    Dim coll, dcoll, favcoll As New Collection
 #End Region
 #Region "Taskbar menu"
     ''' <summary>
@@ -414,6 +414,7 @@ Public Class menu_form
                 iconform.TopMost = True
                 iconform.BringToFront()
                 iconform.Visible = True
+                iform_vis = True
             Case "left"
                 iconform.Visible = False
                 Me.Location = New Point(My.Computer.Screen.WorkingArea.Left, 0)

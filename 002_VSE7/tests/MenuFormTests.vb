@@ -1,0 +1,156 @@
+Imports System.IO
+Imports System.Reflection
+Imports Microsoft.Win32
+Imports Xunit
+
+''' <summary>
+''' menu_form and its buttons as the program joins them: the default instances, the .conf files
+''' beside the program, and shortcuts and registry keys made here.
+''' </summary>
+Public Class MenuFormTests
+    Private ReadOnly work As String = Path.Combine(Path.GetTempPath(), "vse7-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly programDir As String = Path.GetDirectoryName(GetType(menu_form).Assembly.Location)
+
+    Public Sub New()
+        Directory.CreateDirectory(work)
+        ' The Internet and E-mail buttons read the default browser and mailer from the registry.
+        For Each scheme As String In New String() {"http", "mailto"}
+            Dim exe As String = Path.Combine(work, scheme & "client.exe")
+            File.WriteAllText(exe, "")
+            Using key As RegistryKey = Registry.ClassesRoot.CreateSubKey(scheme & "\shell\open\command")
+                key.SetValue("", """" & exe & """ -- ""%1""")
+            End Using
+        Next
+        File.Delete(Path.Combine(programDir, "appcount.conf"))
+        File.Delete(Path.Combine(programDir, "pinnedprog.conf"))
+    End Sub
+
+    Private Function NewProgram(ByVal name As String) As String
+        Dim exe As String = Path.Combine(work, name & ".exe")
+        File.WriteAllText(exe, "")
+        Return exe
+    End Function
+
+    Private Function NewShortcut(ByVal name As String, ByVal target As String, Optional ByVal folder As String = Nothing) As String
+        Dim lnk As String = Path.Combine(If(folder, work), name & ".lnk")
+        Directory.CreateDirectory(Path.GetDirectoryName(lnk))
+        WriteLnk(lnk, target)
+        Return lnk
+    End Function
+
+    Private Shared Function Paths(ByVal panel As Control) As String
+        Return String.Join("|", panel.Controls.OfType(Of pinnedbutton1)().Select(Function(b) b.path))
+    End Function
+
+    <Fact>
+    Public Sub RatedAppsAreCountedSavedAndReadBack()
+        Dim editor As String = NewProgram("editor")
+        Dim lnk As String = NewShortcut("Editor", editor)
+        Dim menu As New menu_form
+
+        Assert.Equal(0, menu.CountRatedApps())
+        menu.RateApp(lnk)
+        menu.RateApp(lnk)
+
+        Assert.Equal(lnk & ";2" & vbNewLine, File.ReadAllText(Path.Combine(programDir, "appcount.conf")))
+        Assert.Equal(editor, Paths(menu.FlowLayoutPanel1))
+        Assert.Equal("Internet", CType(menu.FlowLayoutPanel1.Controls(0), progbutton).txt)
+
+        Dim restarted As New menu_form
+        restarted.GetRatedApps()
+        Assert.Equal(1, restarted.CountRatedApps())
+    End Sub
+
+    <Fact>
+    Public Sub PinnedProgramsAreReadSkippingMissingFilesAndMatchRatedShortcuts()
+        Dim player As String = NewProgram("player")
+        File.WriteAllText(Path.Combine(programDir, "pinnedprog.conf"), player & vbNewLine & Path.Combine(work, "gone.exe") & vbNewLine)
+        Dim menu As New menu_form
+
+        menu.GetPinnedProgs()
+
+        Assert.Equal(player, Paths(menu.FlowLayoutPanel1))
+        Assert.Equal(1, menu.PinnedProgs.Count)
+        Assert.True(menu.CompareRatedAppToPinnedApp(NewShortcut("Player2", player)))
+        Assert.False(menu.CompareRatedAppToPinnedApp(NewShortcut("Other", NewProgram("other"))))
+    End Sub
+
+    <Fact>
+    Public Sub PinningAndUnpinningRewritesPinnedProgConf()
+        Dim menu As menu_form = Global.VSE7.My.MyProject.Forms.menu_form
+        menu.PinnedProgs.Clear()
+        menu.FlowLayoutPanel1.Controls.Clear()
+        Dim first As New pinnedbutton1 With {.path = NewProgram("first")}
+        Dim second As New pinnedbutton1 With {.path = NewProgram("second")}
+        menu.FlowLayoutPanel1.Controls.AddRange(New Control() {first, second})
+        Dim conf As String = Path.Combine(programDir, "pinnedprog.conf")
+        Dim onPin As MethodInfo = GetType(Control).GetMethod("OnMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim pinClick As New MouseEventArgs(MouseButtons.Left, 1, first.Width - 5, 5, 0)
+
+        onPin.Invoke(first, New Object() {pinClick})
+        onPin.Invoke(second, New Object() {New MouseEventArgs(MouseButtons.Left, 1, second.Width - 5, 5, 0)})
+        Assert.True(first.pinned)
+        Assert.Equal(second.path & vbNewLine & first.path & vbNewLine, File.ReadAllText(conf))
+
+        onPin.Invoke(first, New Object() {pinClick})
+        Assert.False(first.pinned)
+        Assert.Equal(second.path & vbNewLine, File.ReadAllText(conf))
+        Assert.Equal(1, menu.PinnedProgs.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ShortcutTargetsAreReadOnlyForExistingFiles()
+        Dim menu As New menu_form
+        Dim target As MethodInfo = GetType(menu_form).GetMethod("GetLNKTargetPath", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim program As String = NewProgram("calc")
+        Dim notALink As String = Path.Combine(work, "notes.lnk")
+        File.WriteAllText(notALink, "plain text")
+
+        Assert.Equal(program, target.Invoke(menu, New Object() {NewShortcut("Calc", program)}))
+        Assert.Null(target.Invoke(menu, New Object() {NewShortcut("Gone", Path.Combine(work, "gone.exe"))}))
+        Assert.Null(target.Invoke(menu, New Object() {notALink}))
+    End Sub
+
+    <Fact>
+    Public Sub ProgramSearchListsTheMatchingShortcutsOfAllPrograms()
+        Dim menu As New menu_form
+        menu.AllProgPath = Path.Combine(work, "All Programs")
+        NewShortcut("Paint", NewProgram("paint"), Path.Combine(menu.AllProgPath, "Accessories"))
+        NewShortcut("Paint Shop", NewProgram("shop"), menu.AllProgPath)
+        NewShortcut("Notepad", NewProgram("notepad"), menu.AllProgPath)
+        menu.CreateControl()
+        Dim done As Boolean = False
+        AddHandler menu.search_bgworker.RunWorkerCompleted, Sub() done = True
+
+        menu.TextBox1.Text = "Paint"
+        menu.search_bgworker.RunWorkerAsync()
+        Dim until As Date = Date.Now.AddSeconds(20)
+        Do Until done OrElse Date.Now > until
+            Application.DoEvents()
+        Loop
+
+        Dim found As List(Of String) = menu.searchpanel.Controls.OfType(Of resultpanel)().Select(Function(r) CStr(r.txt)).ToList()
+        found.Sort()
+        Assert.Equal(New String() {"Paint", "Paint Shop"}, found.ToArray())
+        Assert.Equal("Programs", menu.searchpanel.Controls.OfType(Of titlepanel)().Single().txt)
+    End Sub
+
+    <Fact>
+    Public Sub FoldersOfTheTreeAreFilledWhenFirstExpanded()
+        Dim menu As New menu_form
+        menu.AllProgPath = Path.Combine(work, "All Programs")
+        Dim calc As String = NewShortcut("Calculator", NewProgram("calc"), Path.Combine(menu.AllProgPath, "Accessories"))
+        Directory.CreateDirectory(Path.Combine(menu.AllProgPath, "Accessories", "System Tools"))
+        Dim node As TreeNode = menu.TreeView1.Nodes.Add("Accessories")
+        node.Tag = "d"
+        node.Nodes.Add("")
+
+        node.Expand()
+
+        Assert.Equal(New String() {"System Tools", "Calculator"}, node.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+        Assert.Equal("d", node.Nodes(0).Tag)
+        Assert.Equal("", node.Nodes(0).Nodes(0).Text)
+        Assert.Equal(calc, node.Nodes(1).Tag)
+    End Sub
+
+End Class

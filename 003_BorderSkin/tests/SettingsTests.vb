@@ -38,6 +38,16 @@ Public Class SettingsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AnExcludedWindowMatchesEachOfItsCommaSeparatedClasses()
+        Dim explorer As New ExecludedWindow("Windows Explorer", "explorer", "CabinetWClass,ExploreWClass", "", False)
+        Assert.True(explorer.ClassContains("CabinetWClass"))
+        Assert.True(explorer.ClassContains("explorewclass"))
+        Assert.False(explorer.ClassContains("Notepad"))
+        Assert.False(explorer.ClassContains("CabinetWClass,ExploreWClass,"))
+        Assert.True(New ExecludedWindow("Any", "app", "", "", False).ClassContains("Whatever"))
+    End Sub
+
     Public Class SettingsReader
         Inherits MarshalByRefObject
 

@@ -39,6 +39,21 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub RunAtStartupWritesAndRemovesTheRunValue()
+        ' The value is named after the program (BorderSkin) and holds the running executable.
+        Dim runKey As String = "Software\Microsoft\Windows\CurrentVersion\Run"
+        Settings.RunStartUp = True
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(runKey)
+            Assert.Equal(Application.ExecutablePath, key.GetValue("BorderSkin"))
+        End Using
+        Settings.RunStartUp = False
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(runKey)
+            Assert.Null(key.GetValue("BorderSkin"))
+        End Using
+        Assert.False(Settings.RunStartUp)
+    End Sub
+
+    <Fact>
     Public Sub AnExcludedWindowMatchesEachOfItsCommaSeparatedClasses()
         Dim explorer As New ExecludedWindow("Windows Explorer", "explorer", "CabinetWClass,ExploreWClass", "", False)
         Assert.True(explorer.ClassContains("CabinetWClass"))

@@ -7,13 +7,14 @@ Imports Xunit
 Public Class IniFileTests
 
     Private Shared Function NewIni() As IniFile
-        Return New IniFile(Path.Combine(Path.GetTempPath(), "ini-" & Guid.NewGuid().ToString("N"), "Skin.ini"))
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "ini-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Return New IniFile(Path.Combine(dir, "Skin.ini"))
     End Function
 
     <Fact>
     Public Sub WrittenValuesReadBackAndMissingKeysGiveTheDefault()
         Dim ini As IniFile = NewIni()
-        Directory.CreateDirectory(Path.GetDirectoryName(ini.FileName))
         ini.WriteValue("CAPTION", "FontName", "Tahoma")
         ini.WriteValue("CAPTION", "FontSize", 9)
         ini.WriteValue("Settings", "BlurEnabled", True)
@@ -32,7 +33,6 @@ Public Class IniFileTests
     <Fact>
     Public Sub DeleteValueAndDeleteSectionRemoveOnlyTheirPart()
         Dim ini As IniFile = NewIni()
-        Directory.CreateDirectory(Path.GetDirectoryName(ini.FileName))
         ini.WriteValue("A", "One", "1")
         ini.WriteValue("A", "Two", "2")
         ini.WriteValue("B", "Three", "3")

@@ -213,7 +213,7 @@ int WritePrivateProfileString(const char *section, const char *key, const char *
             ini.line[at] = text;
         } else {
             at = section_end(&ini, header);
-            while (at > header + 1 && !*trim(ini.line[at - 1])) at--;
+            while (at > header + 1 && ini.line[at - 1][strspn(ini.line[at - 1], " \t")] == 0) at--;
             insert_line(&ini, at, text);
         }
     }

@@ -45,6 +45,7 @@ Public Class Ziplib
 
             zis.close()
             fis.close()
+            Return bRetVal
 
         Catch ex As Exception
             Throw New Exception(ex.Message)

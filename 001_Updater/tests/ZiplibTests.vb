@@ -17,7 +17,7 @@ Public Class ZiplibTests
         ' Compress keeps each path after its first three characters (the drive, on Windows).
         Dim dest As String = Path.Combine(work, "out") & "/"
         Directory.CreateDirectory(dest)
-        Ziplib.Uncompress(zip, dest)
+        Assert.True(Ziplib.Uncompress(zip, dest))
         Dim kept As String = Path.Combine(dest, src.Substring(3))
         Assert.Equal("top level", File.ReadAllText(Path.Combine(kept, "readme.txt")))
         Assert.Equal(New Byte() {0, 200, 7, 255}, File.ReadAllBytes(Path.Combine(kept, "docs", "data.bin")))

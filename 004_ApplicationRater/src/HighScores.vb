@@ -99,6 +99,7 @@ Public Class HighScores
 				iPlayerCount += 1
 			End If
 		Next
+		If iPlayerCount > 0 Then m_iMinScore = CType(GetScores()(m_alHighScores.Count - 1), HighScore).Score
 
 		Return iPlayerCount
 	End Function

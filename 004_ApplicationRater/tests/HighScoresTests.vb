@@ -47,6 +47,19 @@ Public Class HighScoresTests
     End Sub
 
     <Fact>
+    Public Sub FullListComparesWithTheLowestScoreAfterAnIncrease()
+        Dim scores As New HighScores(3)
+        scores.AddScore("a", 10)
+        scores.AddScore("b", 20)
+        scores.AddScore("c", 30)
+        For i As Integer = 1 To 5
+            scores.IncreaseScore("a")
+        Next
+        Assert.False(scores.AddScore("d", 12))
+        Assert.Equal("c=30,b=20,a=15", Names(scores))
+    End Sub
+
+    <Fact>
     Public Sub ClearListEmptiesAndResetsTheMinimum()
         Dim scores As New HighScores(1)
         scores.AddScore("a", 10)

@@ -205,6 +205,7 @@ Public Class WindowsManager
     End Sub
 
     Private Sub On_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        TrayIcon.Visible = False
         Settings.Save()
     End Sub
     Private Sub ExitItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitItem.Click

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Runtime.Serialization
 Imports Xunit
 
 ''' <summary>
@@ -39,13 +38,12 @@ Public Class SkinLayoutTests
 
     <Fact>
     Public Sub AButtonIsHoveredInsideItsHitRectBothEdgesIncluded()
-        Dim ini As IniFile = SkinIni("[MIN-BUTTON]", "Position=Right", "PosX=10", "PosY=4", "MaximizedPosX=20", "MaximizedPosY=0")
-        ' SkinImg's constructor needs gdi32's CreateCompatibleDC, which Mono here sends to libgdiplus,
-        ' where it does not exist; the button is therefore made without it and given its section.
-        Dim btn As SkinBtn = CType(FormatterServices.GetUninitializedObject(GetType(SkinBtn)), SkinBtn)
-        btn.Width = 24
-        btn.Info = New SkinItem(ini, "MIN-BUTTON")
-        btn.HitRect = New Rectangle(2, 1, 20, 18)
+        Dim ini As IniFile = SkinIni("[MIN-BUTTON]", "Position=Right", "PosX=10", "PosY=4", "MaximizedPosX=20", "MaximizedPosY=0", "Rect=2,1,20,18")
+        Dim png As String = Path.Combine(Path.GetDirectoryName(ini.FileName), "Min-Button.png")
+        Using bmp As New Bitmap(24, 80)
+            bmp.Save(png, Imaging.ImageFormat.Png)
+        End Using
+        Dim btn As New SkinBtn(png, ini)
         Dim block As New Size(300, 30)
 
         Assert.Equal(266, btn.X(300))
@@ -56,6 +54,19 @@ Public Class SkinLayoutTests
         Assert.False(btn.IsHover(New Point(270, 24), block))
         Assert.True(btn.IsHover(New Point(258, 1), block, True))
         Assert.False(btn.IsHover(New Point(279, 5), block, True))
+    End Sub
+
+    <Fact>
+    Public Sub TheShippedAeroExplorerSkinLoadsWithItsBuffersAndNavigationButtons()
+        ' As Skin_Click makes it, from the Themes folder beside the assembly.
+        Dim skin As New BSSkin(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Themes\Aero Explorer"))
+        Assert.Equal("Aero Explorer", skin.Name)
+        Assert.Equal(New Size(Screen.PrimaryScreen.Bounds.Width, skin.TopImg.Height), skin.Buffer.VBuffer.MainImg.Size)
+        Assert.Equal(New Size(skin.LeftImg.Width, Screen.PrimaryScreen.Bounds.Height), skin.Buffer.HBuffer.MainImg.Size)
+        Assert.NotNull(skin.Buffer.VBuffer.DCGraphics)
+        Assert.NotNull(skin.NavigateBack)
+        Assert.NotNull(skin.NavigateForeward)
+        Assert.Same(skin.CloseBtn, skin.Close2Btn)
     End Sub
 
     <Fact>

@@ -9,6 +9,10 @@
  * - "Hook DLL.dll": SetHook and RemoveHook. There are no other programs' windows to watch here,
  *   so both return success and do nothing else.
  * - user32: FindWindowA and FindWindowExA find nothing (no taskbar here); AnimateWindow succeeds.
+ * - user32's GetDC and ReleaseDC, gdi32's CreateCompatibleDC, CreateCompatibleBitmap and
+ *   SelectObject, psapi's EmptyWorkingSet: a plain stand-in for the renderer, so that a skin
+ *   loads; nothing is drawn. BorderSkin.exe.config sends gdi32, user32 and psapi here
+ *   (dllmap.config beside this file).
  * - fopen, with '\' mapped to '/', for LD_PRELOAD: native code (libgdiplus) opens image files
  *   given Windows paths.
  */
@@ -256,3 +260,29 @@ int RemoveHook(void) { return 1; }
 int FindWindowA(const char *cls, const char *title) { return 0; }
 int FindWindowExA(int parent, int after, const char *cls, const char *title) { return 0; }
 int AnimateWindow(void *hwnd, int time, int flags) { return 1; }
+
+/* ---- user32, gdi32 and psapi: a plain stand-in for Windows' renderer, so that a skin loads ---- */
+
+static int no_object;
+
+/* Screen DCs, bitmaps and the object a DC held: handles that nothing draws to. */
+void *GetDC(void *hwnd) { return &no_object; }
+int ReleaseDC(void *hwnd, void *dc) { return 1; }
+void *CreateCompatibleBitmap(void *dc, int width, int height) { return &no_object; }
+void *SelectObject(void *dc, void *object) { return &no_object; }
+int EmptyWorkingSet(void *process) { return 1; }
+
+/* libgdiplus takes an HDC given to Graphics.FromHdc as its own graphics object, so the memory DC
+ * is the graphics of a 1x1 bitmap made by libgdiplus itself; 0 when libgdiplus can't be had. */
+void *CreateCompatibleDC(void *dc)
+{
+    int (*from_scan0)(int, int, int, int, void *, void **);
+    int (*graphics_of)(void *, void **);
+    void *gdiplus = dlopen("libgdiplus.so.0", RTLD_LAZY), *bitmap = NULL, *graphics = NULL;
+    if (!gdiplus) return NULL;
+    from_scan0 = (int (*)(int, int, int, int, void *, void **))dlsym(gdiplus, "GdipCreateBitmapFromScan0");
+    graphics_of = (int (*)(void *, void **))dlsym(gdiplus, "GdipGetImageGraphicsContext");
+    if (!from_scan0 || !graphics_of || from_scan0(1, 1, 0, 0x26200A /* 32bpp ARGB */, NULL, &bitmap)
+        || graphics_of(bitmap, &graphics)) return NULL;
+    return graphics;
+}

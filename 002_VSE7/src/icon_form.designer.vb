@@ -45,6 +45,7 @@ Partial Class icon_form
         Me.Name = "icon_form"
         Me.ShowIcon = False
         Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "icon_form"
         Me.TopMost = True
         Me.ResumeLayout(False)

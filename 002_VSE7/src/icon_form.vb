@@ -11,16 +11,16 @@ Public Class icon_form
     Public firstrun As Boolean = True
 
     Public Function GetUserImage() As Image
-        ' Keeps the first three characters of the system folder path, such as "C:\", as the root
-        ' for the account picture path.
-        Dim user_sys As String = Environment.GetFolderPath(Environment.SpecialFolder.System).Substring(0, 3)
-        Dim user_img_path As String = user_sys & "Documents and settings\All users\Application Data\Microsoft\User Account Pictures\" & Environment.UserName & ".bmp"
         Dim userimage As Image
 
         ' Lookup order is the shared account picture, then a copy in the temp folder, then the
         ' skin's usertitle.bmp. An error from that last file is not caught here and reaches the
         ' caller.
         Try
+            ' Keeps the first three characters of the system folder path, such as "C:\", as the root
+            ' for the account picture path.
+            Dim user_sys As String = Environment.GetFolderPath(Environment.SpecialFolder.System).Substring(0, 3)
+            Dim user_img_path As String = user_sys & "Documents and settings\All users\Application Data\Microsoft\User Account Pictures\" & Environment.UserName & ".bmp"
             userimage = Image.FromFile(user_img_path)
         Catch ex As Exception
             Try

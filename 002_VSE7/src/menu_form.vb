@@ -24,7 +24,7 @@ Public Class menu_form
     Dim allproghovered As Boolean
     Dim allprogfunction As String
     Dim issearching As Boolean
-    Dim isallprog As Boolean
+    Dim isallprog As Boolean = True
     Dim demoThread As Threading.Thread
     Dim cancel_search_hovered As Boolean
     Public img As Image
@@ -329,8 +329,8 @@ Public Class menu_form
 
         TextBox1.Select(0, 0)
 
-        ' Top-level shortcuts are added before top-level folders. Their text is the full path
-        ' minus the extension until the loop below shortens it.
+        ' Top-level shortcuts are added before top-level folders. Their text is the file name
+        ' minus the extension.
         For Each d As String In My.Computer.FileSystem.GetFiles(AllProgPath)
             If d.Contains("desktop.ini") Then
 
@@ -339,7 +339,7 @@ Public Class menu_form
                 ImageList1.Images.Add(GetIconForLNK(d))
                 tn.ImageIndex = ImageList1.Images.Count - 1
                 tn.SelectedImageIndex = ImageList1.Images.Count - 1
-                tn.Text = Replace(d, My.Computer.FileSystem.GetFileInfo(d).Extension, "")
+                tn.Text = Replace(My.Computer.FileSystem.GetName(d), My.Computer.FileSystem.GetFileInfo(d).Extension, "")
                 tn.Tag = d
                 TreeView1.Nodes.Add(tn)
             End If
@@ -347,7 +347,7 @@ Public Class menu_form
         For Each dir As String In My.Computer.FileSystem.GetDirectories(AllProgPath)
             Dim tn As New TreeNode
             tn.ImageIndex = 0
-            tn.Text = dir
+            tn.Text = My.Computer.FileSystem.GetName(dir)
             tn.Tag = "d"
             TreeView1.Nodes.Add(tn)
             tn.Nodes.Add("")
@@ -1207,7 +1207,7 @@ Public Class menu_form
         TreeView1.SelectedNode = node
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If Not node.Tag = "d" Then
-                Process.Start(node.Tag)
+                Process.Start(GetLNKTargetPath(node.Tag))
                 RateApp(node.Tag)
             Else
                 TreeView1.SelectedNode.Expand()
@@ -1351,7 +1351,7 @@ Public Class menu_form
                         ' target.
                         pic.ico = GetIconForLNK(filename.FullName)
                         pic.txt = Replace(filename.Name, filename.Extension, "")
-                        pic.Tag = filename.FullName
+                        pic.Tag = GetLNKTargetPath(filename.FullName)
                         pic.Visible = True
 
                         AddHandler pic.MouseHover, AddressOf mh
@@ -1372,7 +1372,7 @@ Public Class menu_form
                     Try
                         pic.ico = GetIconForLNK(filename.FullName)
                         pic.txt = Replace(filename.Name, filename.Extension, "")
-                        pic.Tag = filename.FullName
+                        pic.Tag = GetLNKTargetPath(filename.FullName)
                         pic.Visible = True
 
                         AddHandler pic.MouseHover, AddressOf mh

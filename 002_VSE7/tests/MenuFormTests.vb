@@ -21,6 +21,10 @@ Public Class MenuFormTests
                 key.SetValue("", """" & exe & """ -- ""%1""")
             End Using
         Next
+        ' The skin lies beside the program, as installed; the test host's shadow copy has none.
+        If Not Directory.Exists(Path.Combine(programDir, "skin")) Then
+            My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "skin"), Path.Combine(programDir, "skin"))
+        End If
         File.Delete(Path.Combine(programDir, "appcount.conf"))
         File.Delete(Path.Combine(programDir, "pinnedprog.conf"))
     End Sub
@@ -115,8 +119,10 @@ Public Class MenuFormTests
     Public Sub ProgramSearchListsTheMatchingShortcutsOfAllPrograms()
         Dim menu As New menu_form
         menu.AllProgPath = Path.Combine(work, "All Programs")
-        NewShortcut("Paint", NewProgram("paint"), Path.Combine(menu.AllProgPath, "Accessories"))
-        NewShortcut("Paint Shop", NewProgram("shop"), menu.AllProgPath)
+        Dim paint As String = NewProgram("paint")
+        Dim shop As String = NewProgram("shop")
+        NewShortcut("Paint", paint, Path.Combine(menu.AllProgPath, "Accessories"))
+        NewShortcut("Paint Shop", shop, menu.AllProgPath)
         NewShortcut("Notepad", NewProgram("notepad"), menu.AllProgPath)
         menu.CreateControl()
         Dim done As Boolean = False
@@ -129,28 +135,53 @@ Public Class MenuFormTests
             Application.DoEvents()
         Loop
 
-        Dim found As List(Of String) = menu.searchpanel.Controls.OfType(Of resultpanel)().Select(Function(r) CStr(r.txt)).ToList()
+        ' A hit starts the shortcut's target.
+        Dim found As List(Of String) = menu.searchpanel.Controls.OfType(Of resultpanel)().Select(Function(r) r.txt & "=" & CStr(r.Tag)).ToList()
         found.Sort()
-        Assert.Equal(New String() {"Paint", "Paint Shop"}, found.ToArray())
+        Assert.Equal(New String() {"Paint Shop=" & shop, "Paint=" & paint}, found.ToArray())
         Assert.Equal("Programs", menu.searchpanel.Controls.OfType(Of titlepanel)().Single().txt)
     End Sub
 
     <Fact>
-    Public Sub FoldersOfTheTreeAreFilledWhenFirstExpanded()
-        Dim menu As New menu_form
+    Public Sub AClickWhereNoWindowIsShowsTheListTheTileAndAllProgramsByNameAndASecondHidesIt()
+        Dim menu As menu_form = Global.VSE7.My.MyProject.Forms.menu_form
         menu.AllProgPath = Path.Combine(work, "All Programs")
-        Dim calc As String = NewShortcut("Calculator", NewProgram("calc"), Path.Combine(menu.AllProgPath, "Accessories"))
+        ' A shortcut clicked in the tree starts its target, which must be a program this host runs.
+        Dim calc As String = NewShortcut("Calculator", "/bin/true", Path.Combine(menu.AllProgPath, "Accessories"))
         Directory.CreateDirectory(Path.Combine(menu.AllProgPath, "Accessories", "System Tools"))
-        Dim node As TreeNode = menu.TreeView1.Nodes.Add("Accessories")
-        node.Tag = "d"
-        node.Nodes.Add("")
+        NewShortcut("Notepad", NewProgram("notepad"), menu.AllProgPath)
+        ' splash's handler of the mouse hook; no window is there (0), as FindWindow finds no button.
+        Dim click As MethodInfo = GetType(splash).GetMethod("h_mu", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim hook As splash = Global.VSE7.My.MyProject.Forms.splash
 
+        click.Invoke(hook, New Object() {IntPtr.Zero, New WindowsHookLib.LLMouseEventArgs})
+        Assert.True(menu.Visible)
+        Assert.True(menu.FlowLayoutPanel1.Visible)
+        Assert.False(menu.TreeView1.Visible)
+        Assert.Equal(New Point(300, menu.Top - 24), menu.iconform.Location)
+
+        Assert.Equal(New String() {"Notepad", "Accessories"}, menu.TreeView1.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+        Dim node As TreeNode = menu.TreeView1.Nodes(1)
         node.Expand()
-
         Assert.Equal(New String() {"System Tools", "Calculator"}, node.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
         Assert.Equal("d", node.Nodes(0).Tag)
         Assert.Equal("", node.Nodes(0).Nodes(0).Text)
         Assert.Equal(calc, node.Nodes(1).Tag)
+        menu.TreeView1.Visible = True
+        Dim shortcut As Rectangle = node.Nodes(1).Bounds
+        GetType(menu_form).GetMethod("TreeView1_NodeMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menu, New Object() {
+            menu.TreeView1, New TreeNodeMouseClickEventArgs(node.Nodes(1), MouseButtons.Left, 1, shortcut.X + 2, shortcut.Y + 2)})
+        Assert.Equal(calc & ";1" & vbNewLine, File.ReadAllText(Path.Combine(programDir, "appcount.conf")))
+
+        click.Invoke(hook, New Object() {IntPtr.Zero, New WindowsHookLib.LLMouseEventArgs})
+        Assert.False(menu.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub TheTilesPictureFallsBackToTheSkinsWhenNoAccountPictureIsFound()
+        ' This host has no system folder, so no account picture, and no copy in the temp folder.
+        Dim skinPicture As Image = Image.FromFile(Path.Combine(programDir, "skin", "usertitle.bmp"))
+        Assert.Equal(skinPicture.Size, New icon_form().GetUserImage().Size)
     End Sub
 
 End Class

@@ -276,12 +276,15 @@ int EmptyWorkingSet(void *process) { return 1; }
  * is the graphics of a 1x1 bitmap made by libgdiplus itself; 0 when libgdiplus can't be had. */
 void *CreateCompatibleDC(void *dc)
 {
-    int (*from_scan0)(int, int, int, int, void *, void **);
-    int (*graphics_of)(void *, void **);
-    void *gdiplus = dlopen("libgdiplus.so.0", RTLD_LAZY), *bitmap = NULL, *graphics = NULL;
-    if (!gdiplus) return NULL;
-    from_scan0 = (int (*)(int, int, int, int, void *, void **))dlsym(gdiplus, "GdipCreateBitmapFromScan0");
-    graphics_of = (int (*)(void *, void **))dlsym(gdiplus, "GdipGetImageGraphicsContext");
+    static int (*from_scan0)(int, int, int, int, void *, void **);
+    static int (*graphics_of)(void *, void **);
+    void *bitmap = NULL, *graphics = NULL;
+    if (!from_scan0) {
+        void *gdiplus = dlopen("libgdiplus.so.0", RTLD_LAZY);
+        if (!gdiplus) return NULL;
+        graphics_of = (int (*)(void *, void **))dlsym(gdiplus, "GdipGetImageGraphicsContext");
+        from_scan0 = (int (*)(int, int, int, int, void *, void **))dlsym(gdiplus, "GdipCreateBitmapFromScan0");
+    }
     if (!from_scan0 || !graphics_of || from_scan0(1, 1, 0, 0x26200A /* 32bpp ARGB */, NULL, &bitmap)
         || graphics_of(bitmap, &graphics)) return NULL;
     return graphics;

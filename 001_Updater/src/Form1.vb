@@ -7,6 +7,7 @@ Public Class Form1
 
     Private Sub DlUpdateComplete(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
         Try
+            If e.Error IsNot Nothing Then Throw e.Error
             My.Computer.FileSystem.CreateDirectory(My.Application.Info.DirectoryPath + "\temp")
             Ziplib.Uncompress(zipped_update_path, My.Application.Info.DirectoryPath + "\temp\")
 
@@ -41,6 +42,10 @@ Public Class Form1
 
     End Sub
     Private Sub DlComplete(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.Message, MsgBoxStyle.Critical)
+            Exit Sub
+        End If
         Dim str As String = My.Computer.FileSystem.ReadAllText(dlfile)
         Dim strr As String = str
         Dim strvsplit() As String = strr.Split(vbCrLf)
@@ -72,6 +77,7 @@ Public Class Form1
         Else
             MsgBox("No updates found.", MsgBoxStyle.Information)
             My.Computer.FileSystem.WriteAllText(My.Application.Info.DirectoryPath + "\noupdate.conf", "", False)
+            Process.Start(My.Application.Info.DirectoryPath + "\vse7.exe")
             End
         End If
 

@@ -9,9 +9,11 @@ Imports System.Runtime.InteropServices
 Public Class Ziplib
 
     Public Shared Function Uncompress(ByVal strZipFileName As String, ByVal strLocation As String) As Boolean
+        Dim fis As FileInputStream = Nothing
+        Dim zis As ZipInputStream = Nothing
         Try
-            Dim fis As New FileInputStream(strZipFileName)
-            Dim zis As New ZipInputStream(fis)
+            fis = New FileInputStream(strZipFileName)
+            zis = New ZipInputStream(fis)
             Dim zenter As ZipEntry
             Dim bRetVal As Boolean = True
 
@@ -21,6 +23,10 @@ Public Class Ziplib
                 zenter = zis.getNextEntry()
                 If zenter Is Nothing Then
                     Exit Do
+                End If
+                ' An entry is written only inside strLocation.
+                If Not IO.Path.GetFullPath(strLocation.Replace("\", "/") + zenter.getName).StartsWith(IO.Path.GetFullPath(strLocation.Replace("\", "/"))) Then
+                    Throw New Exception("The update holds a file outside its folder: " + zenter.getName)
                 End If
 
                 If zenter.isDirectory = True Then
@@ -43,12 +49,13 @@ Public Class Ziplib
                 End If
             Loop
 
-            zis.close()
-            fis.close()
             Return bRetVal
 
         Catch ex As Exception
             Throw New Exception(ex.Message)
+        Finally
+            If zis IsNot Nothing Then zis.close()
+            If fis IsNot Nothing Then fis.close()
         End Try
     End Function
 

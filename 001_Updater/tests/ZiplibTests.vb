@@ -43,6 +43,23 @@ Public Class ZiplibTests
     End Sub
 
     <Fact>
+    Public Sub UncompressRefusesAnEntryThatLeavesTheFolder()
+        Dim work As String = Path.Combine(Path.GetTempPath(), "ziplib-" & Guid.NewGuid().ToString("N"))
+        Dim dest As String = Path.Combine(work, "temp")
+        Directory.CreateDirectory(dest)
+        Dim zip As String = Path.Combine(work, "update.zip")
+        Using archive As New Compression.ZipArchive(File.Create(zip), Compression.ZipArchiveMode.Create)
+            archive.CreateEntry("../vse7.exe").Open().Close()
+        End Using
+
+        Assert.ThrowsAny(Of Exception)(Sub() Ziplib.Uncompress(zip, dest & "/"))
+        Assert.False(File.Exists(Path.Combine(work, "vse7.exe")))
+        ' The zip is closed again, so it can be deleted or downloaded anew.
+        File.Delete(zip)
+        Directory.Delete(work, True)
+    End Sub
+
+    <Fact>
     Public Sub UncompressOfAMissingZipThrows()
         Dim missing As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".zip")
         Assert.ThrowsAny(Of Exception)(Sub() Ziplib.Uncompress(missing, Path.GetTempPath()))

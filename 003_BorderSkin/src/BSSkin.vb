@@ -205,8 +205,8 @@ Public Class BSSkin
         If Help And Buttons.HelpBox Then If HelpBtn.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.Help
         If Buttons.ResBox And ResBtn.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.Res
         If (Buttons.MinBox Or Buttons.MaxBox Or Buttons.HelpBox) And CloseBtn.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.Close
-        If Not (Buttons.MinBox Or Buttons.MaxBox Or Buttons.HelpBox) And CloseBtn.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.Close
-        If Not (Buttons.MinBox Or Buttons.MaxBox Or Buttons.HelpBox) And CloseBtn.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.Close
+        If Not (Buttons.MinBox Or Buttons.MaxBox Or Buttons.HelpBox) And Close2Btn.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.Close
+        If Not (Buttons.MinBox Or Buttons.MaxBox Or Buttons.HelpBox) And Close2Btn.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.Close
 
         ' The icon box includes both of its edges.
         If MousePos.X >= Icon(Block.Width, Maximized) And MousePos.X <= Icon.X(Block.Width, Maximized) + Icon.Width And _
@@ -383,7 +383,7 @@ Public Class BSSkin
         Select Case BorderType
             Case Globals.BorderID.MaximizedTop
                 pDestPoint = New Point(Me.MaxContent.Left + DestPoint.X, Me.MaxContent.Top + DestPoint.Y)
-                Block = New Rectangle(BorderSize.X + pDestPoint.X, BorderSize.Y + Me.MaxContent.Top, BorderSize.Width - (Me.MaxContent.Right + Content.Left), BorderSize.Height)
+                Block = New Rectangle(BorderSize.X + pDestPoint.X, BorderSize.Y + Me.MaxContent.Top, BorderSize.Width - (Me.MaxContent.Right + Me.MaxContent.Left), BorderSize.Height)
                 Align = Globals.BlurAlign.Vertical
             Case Globals.BorderID.Top
                 pDestPoint = New Point(Content.Left + DestPoint.X, Content.Top + DestPoint.Y)

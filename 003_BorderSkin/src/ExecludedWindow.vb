@@ -60,7 +60,7 @@ Public Class ExecludedWindow : Implements IDisposable
     Public Shared Operator =(ByVal ExecludedWindow1 As ExecludedWindow, ByVal ExecludedWindow2 As ExecludedWindow) As Boolean
         If ExecludedWindow1.ProgramName = ExecludedWindow2.ProgramName And _
             ExecludedWindow1.ProcessName = ExecludedWindow2.ProcessName And _
-            ExecludedWindow1.ClassNames Is ExecludedWindow2.ClassNames And _
+            ExecludedWindow1.ClassNames = ExecludedWindow2.ClassNames And _
             ExecludedWindow1.SkinName = ExecludedWindow2.SkinName And _
             ExecludedWindow1.Skinned = ExecludedWindow2.Skinned _
             Then Return True Else Return False

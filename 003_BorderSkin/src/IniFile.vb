@@ -56,7 +56,7 @@ Imports System.Runtime.InteropServices
 	''' The Integer parameters let a 0 go through as a NULL pointer. With section, key and value all
 	''' NULL, the call writes nothing and only makes the system flush its cached copy of the file.
 	''' </summary>
-	Private Declare Auto Function FlushPrivateProfileString Lib "kernel32.dll" Alias "WritePrivateProfileStringA" (
+	Private Declare Ansi Function FlushPrivateProfileString Lib "kernel32.dll" Alias "WritePrivateProfileStringA" (
 		ByVal lpApplicationName As Integer,
 		ByVal lpKeyName As Integer,
 		ByVal lpString As Integer,

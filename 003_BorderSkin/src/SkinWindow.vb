@@ -167,7 +167,7 @@ Public Class SkinWindow
 
         ' Top
         If Maximized Then
-            If Settings.BlurEnabled And Maximized Then Skin.DrawBlur(BorderID.MaximizedTop, New Rectangle(rcTopMaximized.X, rcTopMaximized.Y, rcTopMaximized.Width, rcTopMaximized.Height), New Point(rcTopMaximized.X, rcTopMaximized.Y))
+            If Settings.BlurEnabled And Maximized Then Skin.DrawBlur(BorderID.MaximizedTop, New Rectangle(pntTop.X, pntTop.Y, rcTopMaximized.Width, rcTopMaximized.Height), New Point(rcTopMaximized.X, rcTopMaximized.Y))
             Skin.DrawBorder(BorderID.MaximizedTop, State, rcTopMaximized)
             ' Reflection is drawn only in the active state.
             If Settings.Reflection And State = ImgState.Activate Then Skin.DrawReflection(X, Y, Width, Skin.MaximizedTopImg.Height, Maximized)
@@ -191,7 +191,7 @@ Public Class SkinWindow
         Skin.DrawBorder(BorderID.Bottom, State, rcBottom)
 
         ' Blit The Every Single Border
-        LayeredUpdate(Top.Handle, pntTop, rcTop)
+        LayeredUpdate(Top.Handle, pntTop, If(Maximized, rcTopMaximized, rcTop))
         LayeredUpdate(Left.Handle, pntLeft, rcLeft)
         LayeredUpdate(Right.Handle, pntRight, rcRight)
         LayeredUpdate(Bottom.Handle, pntBottom, rcBottom)

@@ -47,12 +47,15 @@ Public Class TTSkinConvertor
         IniFileDist.WriteValue("RES-BUTTON", "3State", IniMaxSkin.GetString("MAX-BUTTON", "3State", "No"))
         ' Shifts by the difference of one sixth of each image's height, e.g. heights 126 and 120
         ' give 21 - 20 = 1.
-        MinPoint.Y = Globals.GetPoint(IniMaxSkin, "MIN-BUTTON").Y + (Image.FromFile(Path.Combine(SrcPath, "Maximized\Min-Button.png")).Height / 6 - Image.FromFile(Path.Combine(SrcPath, "Normal\Min-Button.png")).Height / 6)
-        ClosePoint.Y = Globals.GetPoint(IniMaxSkin, "CLOSE-BUTTON").Y + (Image.FromFile(Path.Combine(SrcPath, "Maximized\Close-Button.png")).Height / 6 - Image.FromFile(Path.Combine(SrcPath, "Normal\Close-Button.png")).Height / 6)
+        Using MaxMinImg As Image = Image.FromFile(Path.Combine(SrcPath, "Maximized\Min-Button.png")), NormalMinImg As Image = Image.FromFile(Path.Combine(SrcPath, "Normal\Min-Button.png")),
+              MaxCloseImg As Image = Image.FromFile(Path.Combine(SrcPath, "Maximized\Close-Button.png")), NormalCloseImg As Image = Image.FromFile(Path.Combine(SrcPath, "Normal\Close-Button.png"))
+            MinPoint.Y = Globals.GetPoint(IniMaxSkin, "MIN-BUTTON").Y + (MaxMinImg.Height / 6 - NormalMinImg.Height / 6)
+            ClosePoint.Y = Globals.GetPoint(IniMaxSkin, "CLOSE-BUTTON").Y + (MaxCloseImg.Height / 6 - NormalCloseImg.Height / 6)
 
-        ' Shifts by the full width difference, e.g. 30 and 26 wide gives +4.
-        MinPoint.X = Globals.GetPoint(IniMaxSkin, "MIN-BUTTON").X + (Image.FromFile(Path.Combine(SrcPath, "Maximized\Min-Button.png")).Width - Image.FromFile(Path.Combine(SrcPath, "Normal\Min-Button.png")).Width)
-        ClosePoint.X = Globals.GetPoint(IniMaxSkin, "CLOSE-BUTTON").X + (Image.FromFile(Path.Combine(SrcPath, "Maximized\Close-Button.png")).Width - Image.FromFile(Path.Combine(SrcPath, "Normal\Close-Button.png")).Width)
+            ' Shifts by the full width difference, e.g. 30 and 26 wide gives +4.
+            MinPoint.X = Globals.GetPoint(IniMaxSkin, "MIN-BUTTON").X + (MaxMinImg.Width - NormalMinImg.Width)
+            ClosePoint.X = Globals.GetPoint(IniMaxSkin, "CLOSE-BUTTON").X + (MaxCloseImg.Width - NormalCloseImg.Width)
+        End Using
 
 
         ' Handle Caption

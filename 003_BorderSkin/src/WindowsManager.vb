@@ -69,7 +69,7 @@ Public Class WindowsManager
         Return Nothing
     End Function
     ''' <summary>
-    ''' Every tracked window is given Settings.GSkin, whatever skin it was created with.
+    ''' Every tracked window is given Settings.GSkin; an excluded one keeps its own (see hWndSkin).
     ''' </summary>
     Public Sub RefreshAll()
         Dim SkinWindow As SkinWindow
@@ -265,7 +265,7 @@ Public Class WindowsManager
             MessageBox.Show("This not a valid TrueTransparncey Skin")
             Exit Sub
         End If
-        Call TTSkinConvertor.Convert(fl.SelectedPath, IO.Path.Combine("Themes\", IO.Path.GetFileName(fl.SelectedPath)))
+        Call TTSkinConvertor.Convert(fl.SelectedPath, IO.Path.Combine(My.Application.Info.DirectoryPath, "Themes\" & IO.Path.GetFileName(fl.SelectedPath)))
         RefreshSkinItems()
     End Sub
     Private Sub BlurValueItem_MouseEnter() Handles BlurValueItem.MouseEnter

@@ -61,6 +61,10 @@ Public Class SettingsTests
         Assert.False(explorer.ClassContains("Notepad"))
         Assert.False(explorer.ClassContains("CabinetWClass,ExploreWClass,"))
         Assert.True(New ExecludedWindow("Any", "app", "", "", False).ClassContains("Whatever"))
+        ' Entries are equal by their values, however their strings were made.
+        Dim classes As String = String.Join(",", "CabinetWClass", "ExploreWClass")
+        Assert.True(explorer = New ExecludedWindow("Windows Explorer", "explorer", classes, "", False))
+        Assert.True(explorer <> New ExecludedWindow("Windows Explorer", "explorer", "CabinetWClass", "", False))
     End Sub
 
     Public Class SettingsReader

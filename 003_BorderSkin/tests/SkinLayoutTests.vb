@@ -70,6 +70,24 @@ Public Class SkinLayoutTests
     End Sub
 
     <Fact>
+    Public Sub WithNoOtherCaptionButtonTheCloseButtonIsHitWhereClose2IsDrawn()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "skin-" & Guid.NewGuid().ToString("N"), "Plain")
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Themes", "Aero Explorer"), dir)
+        File.Copy(Path.Combine(dir, "Close-Button.png"), Path.Combine(dir, "Close2-Button.png"))
+        Dim ini As New IniFile(Path.Combine(dir, "Skin.ini"))
+        For Each entry As String In New String() {"PosX=100", "PosY=5", "Position=Right", "Rect=0,0,24,20"}
+            ini.WriteValue("CLOSE2-BUTTON", entry.Split("="c)(0), entry.Split("="c)(1))
+        Next
+        ini.Flush()
+        Dim skin As New BSSkin(dir)
+        Dim block As New Size(300, 30)
+
+        Assert.Equal(BtnTest.Close, skin.HitTest(New Point(skin.Close2Btn.X(300) + 2, 7), block, New BorderBtns))
+        Assert.Equal(BtnTest.TopBorder, skin.HitTest(New Point(skin.CloseBtn.X(300) + 2, 7), block, New BorderBtns))
+        Assert.Equal(BtnTest.Close, skin.HitTest(New Point(skin.CloseBtn.X(300) + 2, 7), block, New BorderBtns With {.MinBox = True}))
+    End Sub
+
+    <Fact>
     Public Sub GlobalsReadersFallBackToTheirDefaults()
         Dim ini As IniFile = SkinIni("[MAX-BUTTON]", "Position=CENTER", "3State=yes",
                                      "[CAPTION]", "HorizontalAlignment=Right", "VerticalAlignment=Top",

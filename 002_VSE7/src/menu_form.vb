@@ -83,16 +83,20 @@ Public Class menu_form
         Try
             For Each oFileInfo In oCurrDir.GetFiles
                 If Not oFileInfo.Name = "desktop.ini" Then
-                    Dim oNode As New TreeNode
-                    oNode.Text = Replace(oFileInfo.Name, oFileInfo.Extension, "")
-                    ' Each file adds exactly one image, so Count - 1 is the index of the icon just
-                    ' added. Index 0 stays the folder image.
-                    ImageList1.Images.Add(GetIconForLNK(oFileInfo.FullName))
-                    oNode.ImageIndex = ImageList1.Images.Count - 1
-                    oNode.SelectedImageIndex = ImageList1.Images.Count - 1
-                    oNode.Tag = oFileInfo.FullName
-                    oParent.Nodes.Add(oNode)
-                    oNode.Nodes.Add("")
+                    Try
+                        Dim oNode As New TreeNode
+                        oNode.Text = Replace(oFileInfo.Name, oFileInfo.Extension, "")
+                        ' Each file adds exactly one image, so Count - 1 is the index of the icon just
+                        ' added. Index 0 stays the folder image.
+                        ImageList1.Images.Add(GetIconForLNK(oFileInfo.FullName))
+                        oNode.ImageIndex = ImageList1.Images.Count - 1
+                        oNode.SelectedImageIndex = ImageList1.Images.Count - 1
+                        oNode.Tag = oFileInfo.FullName
+                        oParent.Nodes.Add(oNode)
+                        oNode.Nodes.Add("")
+                    Catch ex As Exception
+                        ' A file with no icon, such as a shortcut whose target is gone, is left out.
+                    End Try
                 End If
             Next
         Catch ex As Exception
@@ -108,6 +112,7 @@ Public Class menu_form
         Dim defaultVal As Microsoft.Win32.RegistryKey
         defaultVal = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(regpath)
         Dim s As String = CType(defaultVal.GetValue(Nothing), String)
+        defaultVal.Close()
         ' The match starts at the first non-quote character and runs greedily to the last ".exe".
         ' For example, "C:\Program Files\B\b.exe" -- "%1" yields C:\Program Files\B\b.exe.
         Dim oReg As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("[^""].*\.exe", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
@@ -119,6 +124,7 @@ Public Class menu_form
         Dim defaultVal As Microsoft.Win32.RegistryKey
         defaultVal = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(regpath)
         Dim s As String = CType(defaultVal.GetValue(Nothing), String)
+        defaultVal.Close()
         Dim oReg As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("[^""].*\.exe", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Dim oMatch As System.Text.RegularExpressions.Match = oReg.Match(s)
         Return oMatch.Captures.Item(0).Value
@@ -335,13 +341,17 @@ Public Class menu_form
             If d.Contains("desktop.ini") Then
 
             Else
-                Dim tn As New TreeNode
-                ImageList1.Images.Add(GetIconForLNK(d))
-                tn.ImageIndex = ImageList1.Images.Count - 1
-                tn.SelectedImageIndex = ImageList1.Images.Count - 1
-                tn.Text = Replace(My.Computer.FileSystem.GetName(d), My.Computer.FileSystem.GetFileInfo(d).Extension, "")
-                tn.Tag = d
-                TreeView1.Nodes.Add(tn)
+                Try
+                    Dim tn As New TreeNode
+                    ImageList1.Images.Add(GetIconForLNK(d))
+                    tn.ImageIndex = ImageList1.Images.Count - 1
+                    tn.SelectedImageIndex = ImageList1.Images.Count - 1
+                    tn.Text = Replace(My.Computer.FileSystem.GetName(d), My.Computer.FileSystem.GetFileInfo(d).Extension, "")
+                    tn.Tag = d
+                    TreeView1.Nodes.Add(tn)
+                Catch ex As Exception
+                    ' A file with no icon, such as a shortcut whose target is gone, is left out.
+                End Try
             End If
         Next
         For Each dir As String In My.Computer.FileSystem.GetDirectories(AllProgPath)
@@ -449,9 +459,9 @@ Public Class menu_form
             If e.X > 265 And e.X < 400 And e.Y > 225 And e.Y < 258 Then
                 ContextMenuStrip1.Items.Clear()
                 ' Items are cleared first because AddItems only appends. CancelAsync only requests
-                ' a stop, and RunWorkerAsync throws if the previous run is still busy.
+                ' a stop, so while the previous run is still busy it goes on and shows the menu.
                 recentitems_bg.CancelAsync()
-                recentitems_bg.RunWorkerAsync()
+                If Not recentitems_bg.IsBusy Then recentitems_bg.RunWorkerAsync()
 
             End If
             If e.X > 265 And e.X < 400 And e.Y > 258 And e.Y < 291 Then
@@ -1072,6 +1082,7 @@ Public Class menu_form
     ''' </summary>
     Public Sub AddRatedApps()
         FlowLayoutPanel1.Controls.Clear()
+        PinnedProgs.Clear()
         Dim p1 As New progbutton
         p1.path = GetDefaultBrowserPath()
         p1.ico = System.Drawing.Icon.ExtractAssociatedIcon(p1.path)
@@ -1101,7 +1112,7 @@ Public Class menu_form
             ' first score and no rated program is added.
             If PinnedProgs.Count > 0 Then
                 If c <= 7 - PinnedProgs.Count Then
-                    If My.Computer.FileSystem.FileExists(score.Player.Trim) Then
+                    If IsLNKExist(score.Player.Trim) Then
                         If Not CompareRatedAppToPinnedApp(score.Player.Trim) Then
                             Dim pinnedprog As New pinnedbutton1
                             ' Player is a shortcut path. The button launches the shortcut's target
@@ -1110,7 +1121,7 @@ Public Class menu_form
                             pinnedprog.ico = GetIconForLNK(score.Player.Trim)
                             AddHandler pinnedprog.MouseHover, AddressOf HideAllSelectionOnMouseHover
                             FlowLayoutPanel1.Controls.Add(pinnedprog)
-                            c = 1
+                            c += 1
                         End If
                     End If
                 Else
@@ -1118,7 +1129,7 @@ Public Class menu_form
                 End If
             Else
                 ' With nothing pinned, rated programs are added without the seven-slot check.
-                If My.Computer.FileSystem.FileExists(score.Player.Trim) Then
+                If IsLNKExist(score.Player.Trim) Then
                     If Not CompareRatedAppToPinnedApp(score.Player.Trim) Then
                         Dim pinnedprog As New pinnedbutton1
                         pinnedprog.path = GetLNKTargetPath(score.Player.Trim)
@@ -1137,15 +1148,14 @@ Public Class menu_form
         countfile = My.Application.Info.DirectoryPath & "\appcount.conf"
         If My.Computer.FileSystem.FileExists(countfile) Then
             Dim countstoragetxt As String = My.Computer.FileSystem.ReadAllText(countfile)
-            ' The file is split on the carriage return only, as in GetPinnedProgs. Each non-empty
-            ' line must read path;score, or GetValue(1) throws. data(0) comes from the untrimmed
-            ' line, so from the second line on the path handed to AddScore starts with a line
-            ' feed. AddRatedApps trims Player before using it.
+            ' The file is split on the carriage return only, as in GetPinnedProgs, so each line is
+            ' trimmed of the line feed before it. Each non-empty line must read path;score, or
+            ' GetValue(1) throws.
             Dim shilds As String() = countstoragetxt.Split(vbNewLine)
 
             For Each shild As String In shilds
                 If Not shild.Trim = Nothing Then
-                    Dim data As String() = shild.Split(";")
+                    Dim data As String() = shild.Trim.Split(";")
                     apprater.AddScore(data.GetValue(0), data.GetValue(1))
                     c = 1
                 End If
@@ -1330,8 +1340,8 @@ Public Class menu_form
     ''' <summary>
     ''' coll is filled on a worker thread, but controls must be added on the UI thread, so the call
     ''' re-enters itself through Invoke. At most five program hits are shown, in the order GetFiles
-    ''' returned them. The Programs title appears only when there is at least one hit. Collection
-    ''' indexes start at 1.
+    ''' returned them; a hit whose icon or target can't be read is left out. The Programs title
+    ''' appears only when there is at least one hit. Collection indexes start at 1.
     ''' </summary>
     Private Sub AccessControl()
         If Me.InvokeRequired Then
@@ -1359,7 +1369,6 @@ Public Class menu_form
 
 
                     Catch ex As Exception
-                        i -= 1
                     End Try
 
                 Next
@@ -1380,7 +1389,6 @@ Public Class menu_form
 
 
                     Catch ex As Exception
-                        i -= 1
                     End Try
                 Next
 
@@ -1417,7 +1425,6 @@ Public Class menu_form
 
 
                     Catch ex As Exception
-                        i -= 1
                     End Try
 
                 Next
@@ -1438,7 +1445,6 @@ Public Class menu_form
 
 
                     Catch ex As Exception
-                        i -= 1
                     End Try
                 Next
 
@@ -1474,7 +1480,6 @@ Public Class menu_form
 
 
                     Catch ex As Exception
-                        i -= 1
                     End Try
 
                 Next
@@ -1495,7 +1500,6 @@ Public Class menu_form
 
 
                     Catch ex As Exception
-                        i -= 1
                     End Try
                 Next
 
@@ -1545,6 +1549,10 @@ Public Class menu_form
             Dim filename As New FileInfo(foundFile)
             coll.Add(foundFile)
         Next
+        If search_bgworker.CancellationPending Then
+            e.Cancel = True
+            Exit Sub
+        End If
 
         AccessControl()
     End Sub
@@ -1553,20 +1561,23 @@ Public Class menu_form
     ''' failed program search.
     ''' </summary>
     Private Sub search_bgworker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles search_bgworker.RunWorkerCompleted
-        dock_bg.RunWorkerAsync()
+        If Not e.Cancelled Then dock_bg.RunWorkerAsync()
     End Sub
     ''' <summary>
     ''' Starts a chain of workers. search_bgworker covers programs; its RunWorkerCompleted starts
     ''' dock_bg for documents, whose RunWorkerCompleted starts BackgroundWorker1 for favourites.
     ''' Result groups therefore appear as Programs, Documents, Favorites. CancelAsync only requests
-    ''' cancellation; RunWorkerAsync throws InvalidOperationException if the worker is still busy.
+    ''' cancellation: a cancelled worker shows nothing and ends the chain.
     ''' </summary>
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         coll.Clear()
         searchpanel.Controls.Clear()
         search_bgworker.CancelAsync()
-        search_bgworker.RunWorkerAsync()
         dock_bg.CancelAsync()
+        BackgroundWorker1.CancelAsync()
+        ' A cancelled run ends at its next check; the timer ticks again until all three are free.
+        If search_bgworker.IsBusy Or dock_bg.IsBusy Or BackgroundWorker1.IsBusy Then Exit Sub
+        search_bgworker.RunWorkerAsync()
         Timer1.Stop()
     End Sub
     Private Sub FlowLayoutPanel1_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlowLayoutPanel1.MouseHover
@@ -1662,6 +1673,10 @@ Public Class menu_form
         For Each foundFile1 As String In My.Computer.FileSystem.GetFiles(My.Computer.FileSystem.SpecialDirectories.MyDocuments, FileIO.SearchOption.SearchAllSubDirectories, "*" & TextBox1.Text & "*.*")
             dcoll.Add(foundFile1)
         Next
+        If dock_bg.CancellationPending Then
+            e.Cancel = True
+            Exit Sub
+        End If
         AccessControl2()
     End Sub
     Private Sub searchpanel_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles searchpanel.MouseHover
@@ -1752,11 +1767,15 @@ Public Class menu_form
         For Each foundFile2 As String In My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), FileIO.SearchOption.SearchAllSubDirectories, "*" & TextBox1.Text & "*.*")
             favcoll.Add(foundFile2)
         Next
+        If BackgroundWorker1.CancellationPending Then
+            e.Cancel = True
+            Exit Sub
+        End If
         AccessControl3()
     End Sub
 
     Private Sub dock_bg_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles dock_bg.RunWorkerCompleted
-        BackgroundWorker1.RunWorkerAsync()
+        If Not e.Cancelled Then BackgroundWorker1.RunWorkerAsync()
     End Sub
 
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click

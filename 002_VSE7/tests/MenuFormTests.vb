@@ -60,9 +60,37 @@ Public Class MenuFormTests
         Assert.Equal(editor, Paths(menu.FlowLayoutPanel1))
         Assert.Equal("Internet", CType(menu.FlowLayoutPanel1.Controls(0), progbutton).txt)
 
+        Dim viewer As String = NewShortcut("Viewer", NewProgram("viewer"))
+        menu.RateApp(viewer)
         Dim restarted As New menu_form
         restarted.GetRatedApps()
         Assert.Equal(1, restarted.CountRatedApps())
+        ' A program read back from the second line on is counted up, not added again.
+        restarted.RateApp(viewer)
+        Assert.Equal(lnk & ";2" & vbNewLine & viewer & ";2" & vbNewLine, File.ReadAllText(Path.Combine(programDir, "appcount.conf")))
+    End Sub
+
+    <Fact>
+    Public Sub TheListHoldsSevenProgramsPinnedFirstAndLeavesOutShortcutsWhoseTargetIsGone()
+        Dim player As String = NewProgram("player")
+        File.WriteAllText(Path.Combine(programDir, "pinnedprog.conf"), player & vbNewLine)
+        Dim gone As String = NewProgram("gone")
+        Dim rated As New List(Of String)
+        Dim lines As String = NewShortcut("Gone", gone) & ";9" & vbNewLine
+        For i As Integer = 1 To 7
+            rated.Add(NewProgram("app" & i))
+            lines &= NewShortcut("App" & i, rated(i - 1)) & ";" & (9 - i) & vbNewLine
+        Next
+        File.WriteAllText(Path.Combine(programDir, "appcount.conf"), lines)
+        File.Delete(gone)
+        Dim menu As New menu_form
+        menu.GetRatedApps()
+
+        menu.AddRatedApps()
+        menu.AddRatedApps()
+
+        Assert.Equal(player & "|" & String.Join("|", rated.Take(6)), Paths(menu.FlowLayoutPanel1))
+        Assert.Equal(1, menu.PinnedProgs.Count)
     End Sub
 
     <Fact>
@@ -143,11 +171,55 @@ Public Class MenuFormTests
     End Sub
 
     <Fact>
+    Public Sub AHitThatCanNoLongerBeReadIsLeftOut()
+        Dim menu As New menu_form
+        Dim kept As String = Path.Combine(work, "Report.txt")
+        File.WriteAllText(kept, "")
+        Dim found As Collection = CType(GetType(menu_form).GetField("dcoll", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(menu), Collection)
+        found.Add(Path.Combine(work, "Deleted report.txt"))
+        found.Add(kept)
+
+        Dim show As New Threading.Thread(Sub() GetType(menu_form).GetMethod("AccessControl2", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menu, Nothing))
+        show.IsBackground = True
+        show.Start()
+        Assert.True(show.Join(10000))
+        Assert.Equal(New String() {kept}, menu.searchpanel.Controls.OfType(Of resultpanel)().Select(Function(r) CStr(r.Tag)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ASearchOrRecentItemsAskedForAgainWhileTheLastRunIsBusyWaitsForIt()
+        Dim menu As New menu_form
+        menu.AllProgPath = work
+        menu.CreateControl()
+        Dim tick As MethodInfo = GetType(menu_form).GetMethod("Timer1_Tick", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim click As MethodInfo = GetType(menu_form).GetMethod("menu_form_MouseClick", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim recentItems As New MouseEventArgs(MouseButtons.Left, 1, 300, 240, 0)
+
+        ' The workers end on this thread's messages, so the second start finds the first still busy.
+        tick.Invoke(menu, New Object() {menu.Timer1, EventArgs.Empty})
+        menu.Timer1.Start()
+        tick.Invoke(menu, New Object() {menu.Timer1, EventArgs.Empty})
+        Assert.True(menu.Timer1.Enabled)
+        menu.Timer1.Stop()
+        click.Invoke(menu, New Object() {menu, recentItems})
+        click.Invoke(menu, New Object() {menu, recentItems})
+
+        Dim until As Date = Date.Now.AddSeconds(20)
+        Do While (menu.search_bgworker.IsBusy Or menu.recentitems_bg.IsBusy) AndAlso Date.Now < until
+            Application.DoEvents()
+        Loop
+        menu.ContextMenuStrip1.Close()
+    End Sub
+
+    <Fact>
     Public Sub AClickWhereNoWindowIsShowsTheListTheTileAndAllProgramsByNameAndASecondHidesIt()
         Dim menu As menu_form = Global.VSE7.My.MyProject.Forms.menu_form
         menu.AllProgPath = Path.Combine(work, "All Programs")
         ' A shortcut clicked in the tree starts its target, which must be a program this host runs.
         Dim calc As String = NewShortcut("Calculator", "/bin/true", Path.Combine(menu.AllProgPath, "Accessories"))
+        ' Shortcuts whose target is gone are left out, and the others stay.
+        NewShortcut("Old Game", Path.Combine(work, "gone.exe"), Path.Combine(menu.AllProgPath, "Accessories"))
+        NewShortcut("Old Tool", Path.Combine(work, "gone.exe"), menu.AllProgPath)
         Directory.CreateDirectory(Path.Combine(menu.AllProgPath, "Accessories", "System Tools"))
         NewShortcut("Notepad", NewProgram("notepad"), menu.AllProgPath)
         ' splash's handler of the mouse hook; no window is there (0), as FindWindow finds no button.

@@ -23,10 +23,8 @@ Namespace My
                     ' the match ignore case.
                     alluserprogpath = Replace(Environment.GetFolderPath(Environment.SpecialFolder.System).ToLower(), "windows\system32", "ProgramData\Microsoft\Windows\Start Menu\Programs")
                 Else
-                    ' Every occurrence of the user name in the path becomes "All users", e.g.
-                    ' "...\<user>\Start Menu\Programs" becomes "...\All users\Start
-                    ' Menu\Programs".
-                    alluserprogpath = Replace(Environment.GetFolderPath(Environment.SpecialFolder.Programs), Environment.UserName, "All users")
+                    ' The all-users Start Menu programs, e.g. "...\All Users\Start Menu\Programs".
+                    alluserprogpath = Environment.GetFolderPath(Environment.SpecialFolder.CommonPrograms)
                 End If
                 ' Runs after the per-user copy, and with overwrite on, same-named all-users
                 ' entries replace per-user ones.

@@ -128,11 +128,15 @@ Public Class icon_form
 
         g = System.Drawing.Graphics.FromImage(bm)
         g.DrawImage(myImage, 0, 0, area, GraphicsUnit.Pixel)
+        g.Dispose()
 
         e.Graphics.DrawImage(bm, 0, 25, 64, 40)
+        bm.Dispose()
 
         ' This overlay starts at row 24, one row above the copied strip, and is 41 rows tall.
-        e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\iconbg.png"), 0, 24, Me.Width, 41)
+        Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\iconbg.png")
+            e.Graphics.DrawImage(skinimg, 0, 24, Me.Width, 41)
+        End Using
 
         ' This must list the same hovered flags as the click handler. A new menu entry needs its
         ' flag added in both places.
@@ -144,52 +148,82 @@ Public Class icon_form
 
             ' The picture is inset 5 pixels on each side. On the 64x64 tile it fills 54x54 at
             ' (5,5), and the frame is then drawn over the whole tile.
-            e.Graphics.DrawImage(GetUserImage(), 5, 5, Me.Width - 10, Me.Height - 10)
+            Using userimage As Image = GetUserImage()
+                e.Graphics.DrawImage(userimage, 5, 5, Me.Width - 10, Me.Height - 10)
+            End Using
 
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\userframe.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\userframe.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
 
        
         ' These checks are independent. If several flags are true at once, each image is drawn
         ' over the previous one, so the last true flag in this order shows on top.
         If menu_form.user_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\userfolder.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\userfolder.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.doc_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\my_documents.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\my_documents.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.kepek_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\my_pictures.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\my_pictures.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.music_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\my_music.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\my_music.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.games_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\games.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\games.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.rec_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\recent_items.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\recent_items.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.comp_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\my_computer.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\my_computer.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.net_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\network.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\network.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.connect_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\connectto.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\connectto.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.ctrl_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\controlpanel.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\controlpanel.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.printers_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\printers.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\printers.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.help_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\help.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\help.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         If menu_form.run_hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\run.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\run.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
 
       
@@ -208,6 +242,7 @@ Public Class icon_form
             Me.Opacity = 0
             Dim original3 As Image = ICapture.Window(Me.Handle)
             Me.Opacity = 1
+            If Me.BackgroundImage IsNot Nothing Then Me.BackgroundImage.Dispose()
             Me.BackgroundImage = original3
         Else
             Me.Invalidate()

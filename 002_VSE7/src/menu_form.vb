@@ -817,45 +817,75 @@ Public Class menu_form
         Dim smallBmp As New Bitmap(bmpsize.Width, bmpsize.Height)
         Dim blurGraphics As Graphics = Graphics.FromImage(smallBmp)
         blurGraphics.DrawImage(sourcebm, 0, 0, toret, GraphicsUnit.Pixel)
-        e.Graphics.DrawImage(Image.FromFile(skinpath & "\background.png", True), 0, 0, Me.Width, Me.Height)
+        blurGraphics.Dispose()
+        smallBmp.Dispose()
+        Using skinimg As Image = Image.FromFile(skinpath & "\background.png", True)
+            e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+        End Using
         If user_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 52, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 52, 135, 34)
+            End Using
         End If
         If doc_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 85, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 85, 135, 34)
+            End Using
         End If
         If kepek_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 119, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 119, 135, 34)
+            End Using
         End If
         If music_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 151, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 151, 135, 34)
+            End Using
         End If
         If games_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 184, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 184, 135, 34)
+            End Using
         End If
         If rec_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 225, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 225, 135, 34)
+            End Using
         End If
         If comp_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 258, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 258, 135, 34)
+            End Using
         End If
         If net_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 291, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 291, 135, 34)
+            End Using
         End If
         If connect_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 324, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 324, 135, 34)
+            End Using
         End If
         If ctrl_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 372, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 372, 135, 34)
+            End Using
         End If
         If printers_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 405, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 405, 135, 34)
+            End Using
         End If
         If help_hovered And Not allprogfunction = "search" Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 440, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 440, 135, 34)
+            End Using
         End If
         If run_hovered And Not issearching Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\proghover.png"), 265, 472, 135, 34)
+            Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
+                e.Graphics.DrawImage(skinimg, 265, 472, 135, 34)
+            End Using
         End If
 
 
@@ -864,13 +894,19 @@ Public Class menu_form
         e.Graphics.DrawString("Pictures", Me.Font, Brushes.White, 270, 126)
         e.Graphics.DrawString("Music", Me.Font, Brushes.White, 270, 159)
         e.Graphics.DrawString("Games", Me.Font, Brushes.White, 270, 191)
-        e.Graphics.DrawImage(Image.FromFile(skinpath & "\div.png"), 270, 217, 127, 3)
+        Using skinimg As Image = Image.FromFile(skinpath & "\div.png")
+            e.Graphics.DrawImage(skinimg, 270, 217, 127, 3)
+        End Using
         e.Graphics.DrawString("Recent items", Me.Font, Brushes.White, 270, 233)
-        e.Graphics.DrawImage(Image.FromFile(skinpath & "\white_arrow.png"), 380, 237)
+        Using skinimg As Image = Image.FromFile(skinpath & "\white_arrow.png")
+            e.Graphics.DrawImage(skinimg, 380, 237)
+        End Using
         e.Graphics.DrawString("Computer", Me.Font, Brushes.White, 270, 265)
         e.Graphics.DrawString("Network", Me.Font, Brushes.White, 270, 298)
         e.Graphics.DrawString("Connect to", Me.Font, Brushes.White, 270, 331)
-        e.Graphics.DrawImage(Image.FromFile(skinpath & "\div.png"), 270, 364, 127, 3)
+        Using skinimg As Image = Image.FromFile(skinpath & "\div.png")
+            e.Graphics.DrawImage(skinimg, 270, 364, 127, 3)
+        End Using
         e.Graphics.DrawString("Control Panel", Me.Font, Brushes.White, 270, 381)
         e.Graphics.DrawString("Printers", Me.Font, Brushes.White, 270, 414)
         e.Graphics.DrawString("Help and Support", Me.Font, Brushes.White, 270, 447)
@@ -882,51 +918,85 @@ Public Class menu_form
         Select Case allprogfunction
             Case "back"
                 If allproghovered Then
-                    e.Graphics.DrawImage(Image.FromFile(skinpath & "\progbackground.png"), 12, 478, 244, 26)
+                    Using skinimg As Image = Image.FromFile(skinpath & "\progbackground.png")
+                        e.Graphics.DrawImage(skinimg, 12, 478, 244, 26)
+                    End Using
                 End If
-                e.Graphics.DrawImage(Image.FromFile(skinpath & "\back_arrow.png"), 15, 482, 18, 18)
+                Using skinimg As Image = Image.FromFile(skinpath & "\back_arrow.png")
+                    e.Graphics.DrawImage(skinimg, 15, 482, 18, 18)
+                End Using
                 e.Graphics.DrawString("Back", boldfont, Brushes.Black, 50, 482)
             Case "allprog"
                 If allproghovered Then
-                    e.Graphics.DrawImage(Image.FromFile(skinpath & "\progbackground.png"), 12, 478, 244, 26)
+                    Using skinimg As Image = Image.FromFile(skinpath & "\progbackground.png")
+                        e.Graphics.DrawImage(skinimg, 12, 478, 244, 26)
+                    End Using
                 End If
-                e.Graphics.DrawImage(Image.FromFile(skinpath & "\allprog_arrow.png"), 15, 482, 18, 18)
+                Using skinimg As Image = Image.FromFile(skinpath & "\allprog_arrow.png")
+                    e.Graphics.DrawImage(skinimg, 15, 482, 18, 18)
+                End Using
                 e.Graphics.DrawString("All programs", boldfont, Brushes.Black, 50, 482)
             Case "search"
                 Dim searchcolor As Color = Color.FromArgb(255, 2, 21, 113)
                 Dim sbr As New SolidBrush(searchcolor)
 
-                e.Graphics.DrawImage(Image.FromFile(skinpath & "\searchbg.png"), 0, 0, Me.Width, Me.Height)
+                Using skinimg As Image = Image.FromFile(skinpath & "\searchbg.png")
+                    e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+                End Using
                 If allproghovered Then
-                    e.Graphics.DrawImage(Image.FromFile(skinpath & "\progbackground.png"), 12, 478, 378, 26)
+                    Using skinimg As Image = Image.FromFile(skinpath & "\progbackground.png")
+                        e.Graphics.DrawImage(skinimg, 12, 478, 378, 26)
+                    End Using
                 End If
-                e.Graphics.DrawImage(Image.FromFile(skinpath & "\searchicon.png"), 15, 483, 16, 16)
+                Using skinimg As Image = Image.FromFile(skinpath & "\searchicon.png")
+                    e.Graphics.DrawImage(skinimg, 15, 483, 16, 16)
+                End Using
                 e.Graphics.DrawString("Search the internet", Me.Font, sbr, 35, 483)
+                sbr.Dispose()
 
         End Select
+        boldfont.Dispose()
 
         If Not sh_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\shutdown_def.png"), 265, 513, 54, 26)
+            Using skinimg As Image = Image.FromFile(skinpath & "\shutdown_def.png")
+                e.Graphics.DrawImage(skinimg, 265, 513, 54, 26)
+            End Using
         Else
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\shutdown_hover.png"), 265, 513, 54, 26)
+            Using skinimg As Image = Image.FromFile(skinpath & "\shutdown_hover.png")
+                e.Graphics.DrawImage(skinimg, 265, 513, 54, 26)
+            End Using
         End If
         If Not lock_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\lockdef.png"), 319, 513, 54, 26)
+            Using skinimg As Image = Image.FromFile(skinpath & "\lockdef.png")
+                e.Graphics.DrawImage(skinimg, 319, 513, 54, 26)
+            End Using
         Else
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\lockhov.png"), 319, 513, 54, 26)
+            Using skinimg As Image = Image.FromFile(skinpath & "\lockhov.png")
+                e.Graphics.DrawImage(skinimg, 319, 513, 54, 26)
+            End Using
         End If
         If Not arrow_hovered Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\arrow_def.png"), 372, 513, 24, 26)
+            Using skinimg As Image = Image.FromFile(skinpath & "\arrow_def.png")
+                e.Graphics.DrawImage(skinimg, 372, 513, 24, 26)
+            End Using
         Else
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\arrow_hov.png"), 372, 513, 24, 26)
+            Using skinimg As Image = Image.FromFile(skinpath & "\arrow_hov.png")
+                e.Graphics.DrawImage(skinimg, 372, 513, 24, 26)
+            End Using
         End If
         If Not issearching Then
-            e.Graphics.DrawImage(Image.FromFile(skinpath & "\start_search.png"), 235, 516, 24, 20)
+            Using skinimg As Image = Image.FromFile(skinpath & "\start_search.png")
+                e.Graphics.DrawImage(skinimg, 235, 516, 24, 20)
+            End Using
         Else
             If Not cancel_search_hovered Then
-                e.Graphics.DrawImage(Image.FromFile(skinpath & "\cancel_search.png"), 235, 516, 24, 20)
+                Using skinimg As Image = Image.FromFile(skinpath & "\cancel_search.png")
+                    e.Graphics.DrawImage(skinimg, 235, 516, 24, 20)
+                End Using
             Else
-                e.Graphics.DrawImage(Image.FromFile(skinpath & "\cancel_search_hov.png"), 235, 516, 24, 20)
+                Using skinimg As Image = Image.FromFile(skinpath & "\cancel_search_hov.png")
+                    e.Graphics.DrawImage(skinimg, 235, 516, 24, 20)
+                End Using
             End If
         End If
 

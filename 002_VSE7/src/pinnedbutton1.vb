@@ -101,12 +101,16 @@ Public Class pinnedbutton1
     End Sub
     Private Sub pinnedbutton1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         If hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\progbackground.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\progbackground.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         ' GetVersionInfo throws if path does not name an existing file.
         Dim fversion As FileVersionInfo = FileVersionInfo.GetVersionInfo(path)
         Dim fso As Font = New Font(Me.Font.FontFamily, Me.Font.Size, FontStyle.Regular, Me.Font.Unit)
-        e.Graphics.DrawImage(ico.ToBitmap, 2, 2, 36, 36)
+        Using icobmp As Bitmap = ico.ToBitmap
+            e.Graphics.DrawImage(icobmp, 2, 2, 36, 36)
+        End Using
         Dim txta As String = fversion.FileDescription
         ' Without a file description, the file name minus its extension is shown, e.g. notepad.exe
         ' gives notepad.
@@ -115,11 +119,16 @@ Public Class pinnedbutton1
             txta = Replace(finfo.Name, finfo.Extension, "")
         End If
         e.Graphics.DrawString(txta, Me.Font, Brushes.Black, 42, 12)
+        fso.Dispose()
         If pinhovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\pin.png"), Me.Width - 27, 0, 27, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\pin.png")
+                e.Graphics.DrawImage(skinimg, Me.Width - 27, 0, 27, Me.Height)
+            End Using
         End If
         If unpin = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\unpin.png"), Me.Width - 27, 0, 27, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\unpin.png")
+                e.Graphics.DrawImage(skinimg, Me.Width - 27, 0, 27, Me.Height)
+            End Using
         End If
     End Sub
 

@@ -22,17 +22,22 @@ Public Class progbutton
     End Sub
     Private Sub progbutton_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         If hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\progbackground.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\progbackground.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
         ' This throws if path does not name an existing file, so path must be set before the first
         ' paint.
         Dim fversion As FileVersionInfo = FileVersionInfo.GetVersionInfo(path)
         ' Regular-weight copy of the bold control font, used for the description line.
         Dim fso As Font = New Font(Me.Font.FontFamily, Me.Font.Size, FontStyle.Regular, Me.Font.Unit)
-        e.Graphics.DrawImage(ico.ToBitmap, 2, 2, 36, 36)
+        Using icobmp As Bitmap = ico.ToBitmap
+            e.Graphics.DrawImage(icobmp, 2, 2, 36, 36)
+        End Using
         e.Graphics.DrawString(txt, Me.Font, Brushes.Black, 42, 3)
         Dim txta As String = fversion.FileDescription
         e.Graphics.DrawString(txta, fso, Brushes.Gray, 42, 18)
+        fso.Dispose()
     End Sub
 
     Private Sub progbutton_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -25,12 +25,17 @@ Public Class resultpanel
         ' Hover adds the background image and underlines the text. Text starts at x 24, right of
         ' the 16-pixel icon.
         If hovered = True Then
-            e.Graphics.DrawImage(Image.FromFile(menu_form.skinpath & "\searchhover.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\searchhover.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
             Dim hfont As Font = New Font(Me.Font.FontFamily, Me.Font.Size, FontStyle.Underline, Me.Font.Unit)
             e.Graphics.DrawString(txt, hfont, Brushes.Black, 24, 2)
+            hfont.Dispose()
         Else
             e.Graphics.DrawString(txt, Me.Font, Brushes.Black, 24, 2)
         End If
-        e.Graphics.DrawImage(ico.ToBitmap, 2, 2, 16, 16)
+        Using icobmp As Bitmap = ico.ToBitmap
+            e.Graphics.DrawImage(icobmp, 2, 2, 16, 16)
+        End Using
     End Sub
 End Class

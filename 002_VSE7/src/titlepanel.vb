@@ -21,16 +21,20 @@ Public Class titlepanel
         Dim cline As Color = Color.FromArgb(255, 216, 224, 239)
         Dim cfont As Color = Color.FromArgb(255, 2, 21, 113)
         If Me.hovered Then
-            e.Graphics.DrawImage(System.Drawing.Image.FromFile(menu_form.skinpath & "\searchhover.png"), 0, 0, Me.Width, Me.Height)
+            Using skinimg As Image = System.Drawing.Image.FromFile(menu_form.skinpath & "\searchhover.png")
+                e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
+            End Using
         End If
 
         Dim mBrush As New SolidBrush(cfont)
 
         e.Graphics.DrawString(txt, Me.Font, mBrush, 2, 2)
+        mBrush.Dispose()
 
         Dim p1 As New Pen(cline, 1)
         ' lwidth is the end x, not a length: xloc 80 and lwidth 316 draw a 236 px line at y 10.
         e.Graphics.DrawLine(p1, xloc, 10, lwidth, 10)
+        p1.Dispose()
     End Sub
 
     Private Sub resultpanel_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -1430,6 +1430,7 @@ Public Class menu_form
                         ' Program hits are shortcuts, so the icon is taken from the shortcut's
                         ' target.
                         pic.ico = GetIconForLNK(filename.FullName)
+                        If pic.ico Is Nothing Then Continue For
                         pic.txt = Replace(filename.Name, filename.Extension, "")
                         pic.Tag = GetLNKTargetPath(filename.FullName)
                         pic.Visible = True
@@ -1450,6 +1451,7 @@ Public Class menu_form
                     Dim filename As New FileInfo(coll.Item(i))
                     Try
                         pic.ico = GetIconForLNK(filename.FullName)
+                        If pic.ico Is Nothing Then Continue For
                         pic.txt = Replace(filename.Name, filename.Extension, "")
                         pic.Tag = GetLNKTargetPath(filename.FullName)
                         pic.Visible = True

@@ -175,15 +175,23 @@ Public Class MenuFormTests
         Dim menu As New menu_form
         Dim kept As String = Path.Combine(work, "Report.txt")
         File.WriteAllText(kept, "")
-        Dim found As Collection = CType(GetType(menu_form).GetField("dcoll", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(menu), Collection)
-        found.Add(Path.Combine(work, "Deleted report.txt"))
-        found.Add(kept)
+        Dim program As String = NewProgram("tool")
+        ' A program hit whose target is gone, and a document deleted since the search found it.
+        Dim hits As New Dictionary(Of String, String()) From {
+            {"coll", New String() {NewShortcut("Old Tool", Path.Combine(work, "gone.exe")), NewShortcut("Tool", program)}},
+            {"dcoll", New String() {Path.Combine(work, "Deleted report.txt"), kept}}}
+        For Each hit As KeyValuePair(Of String, String()) In hits
+            Dim found As Collection = CType(GetType(menu_form).GetField(hit.Key, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(menu), Collection)
+            Array.ForEach(hit.Value, Sub(f) found.Add(f))
+        Next
 
-        Dim show As New Threading.Thread(Sub() GetType(menu_form).GetMethod("AccessControl2", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menu, Nothing))
-        show.IsBackground = True
-        show.Start()
-        Assert.True(show.Join(10000))
-        Assert.Equal(New String() {kept}, menu.searchpanel.Controls.OfType(Of resultpanel)().Select(Function(r) CStr(r.Tag)).ToArray())
+        For Each show As String In New String() {"AccessControl", "AccessControl2"}
+            Dim shown As New Threading.Thread(Sub() GetType(menu_form).GetMethod(show, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menu, Nothing))
+            shown.IsBackground = True
+            shown.Start()
+            Assert.True(shown.Join(10000))
+        Next
+        Assert.Equal(New String() {program, kept}, menu.searchpanel.Controls.OfType(Of resultpanel)().Select(Function(r) CStr(r.Tag)).ToArray())
     End Sub
 
     <Fact>

@@ -457,11 +457,13 @@ Public Class menu_form
                 MsgBox("Games")
             End If
             If e.X > 265 And e.X < 400 And e.Y > 225 And e.Y < 258 Then
-                ContextMenuStrip1.Items.Clear()
                 ' Items are cleared first because AddItems only appends. CancelAsync only requests
                 ' a stop, so while the previous run is still busy it goes on and shows the menu.
                 recentitems_bg.CancelAsync()
-                If Not recentitems_bg.IsBusy Then recentitems_bg.RunWorkerAsync()
+                If Not recentitems_bg.IsBusy Then
+                    ContextMenuStrip1.Items.Clear()
+                    recentitems_bg.RunWorkerAsync()
+                End If
 
             End If
             If e.X > 265 And e.X < 400 And e.Y > 258 And e.Y < 291 Then

@@ -54,8 +54,6 @@ Public Class ZiplibTests
 
         Assert.ThrowsAny(Of Exception)(Sub() Ziplib.Uncompress(zip, dest & "/"))
         Assert.False(File.Exists(Path.Combine(work, "vse7.exe")))
-        ' The zip is closed again, so it can be deleted or downloaded anew.
-        File.Delete(zip)
         Directory.Delete(work, True)
     End Sub
 

@@ -18,6 +18,7 @@ Public Class Ziplib
             Dim bRetVal As Boolean = True
 
             Dim bytes(1024) As SByte
+            Dim strRoot As String = IO.Path.GetFullPath(strLocation.Replace("\", "/"))
 
             Do While True
                 zenter = zis.getNextEntry()
@@ -25,7 +26,7 @@ Public Class Ziplib
                     Exit Do
                 End If
                 ' An entry is written only inside strLocation.
-                If Not IO.Path.GetFullPath(strLocation.Replace("\", "/") + zenter.getName).StartsWith(IO.Path.GetFullPath(strLocation.Replace("\", "/"))) Then
+                If Not IO.Path.GetFullPath(strLocation.Replace("\", "/") + zenter.getName).StartsWith(strRoot) Then
                     Throw New Exception("The update holds a file outside its folder: " + zenter.getName)
                 End If
 

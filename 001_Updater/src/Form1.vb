@@ -16,15 +16,15 @@ Public Class Form1
             For Each foundFile As String In My.Computer.FileSystem.GetFiles( _
             My.Application.Info.DirectoryPath + "\temp")
 
-                Dim deconstruct_test As New System.IO.FileInfo(foundFile)
-                My.Computer.FileSystem.CopyFile(foundFile, My.Application.Info.DirectoryPath + "\" + deconstruct_test.Name, True)
+                Dim fileinfo As New System.IO.FileInfo(foundFile)
+                My.Computer.FileSystem.CopyFile(foundFile, My.Application.Info.DirectoryPath + "\" + fileinfo.Name, True)
 
             Next foundFile
 
             For Each foundDirectory As String In My.Computer.FileSystem.GetDirectories( _
              My.Application.Info.DirectoryPath + "\temp")
-                Dim deconstruct_test As New System.IO.DirectoryInfo(foundDirectory)
-                My.Computer.FileSystem.CopyDirectory(foundDirectory, My.Application.Info.DirectoryPath + "\" + deconstruct_test.Name, True)
+                Dim dirinfo As New System.IO.DirectoryInfo(foundDirectory)
+                My.Computer.FileSystem.CopyDirectory(foundDirectory, My.Application.Info.DirectoryPath + "\" + dirinfo.Name, True)
 
             Next foundDirectory
 
@@ -47,8 +47,7 @@ Public Class Form1
             Exit Sub
         End If
         Dim str As String = My.Computer.FileSystem.ReadAllText(dlfile)
-        Dim strr As String = str
-        Dim strvsplit() As String = strr.Split(vbCrLf)
+        Dim strvsplit() As String = str.Split(vbCrLf)
         Dim verstr As String = strvsplit.GetValue(0).ToString.Trim
         Dim verspl() As String = verstr.Split(".")
         Dim ver_maj As Integer = verspl.GetValue(0)
@@ -57,15 +56,15 @@ Public Class Form1
         Dim ver_build As Integer = verspl.GetValue(3)
 
 
-        Dim mystr As System.Diagnostics.FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(My.Application.Info.DirectoryPath + "\vse7.exe")
+        Dim vse7version As System.Diagnostics.FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(My.Application.Info.DirectoryPath + "\vse7.exe")
 
-        If (mystr.ProductMajorPart < ver_maj) Or (mystr.ProductMajorPart <= ver_maj And mystr.ProductMinorPart < ver_min) Or (mystr.ProductMajorPart <= ver_maj And mystr.ProductMinorPart <= ver_min And mystr.ProductBuildPart < ver_rev) Then
+        If (vse7version.ProductMajorPart < ver_maj) Or (vse7version.ProductMajorPart <= ver_maj And vse7version.ProductMinorPart < ver_min) Or (vse7version.ProductMajorPart <= ver_maj And vse7version.ProductMinorPart <= ver_min And vse7version.ProductBuildPart < ver_rev) Then
             If MsgBox("Found new update: " & ver_maj & "." & ver_min & "." & ver_rev & "." & ver_build & vbCrLf & "Ready to install?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 Dim updateClient As New Net.WebClient()
                 AddHandler updateClient.DownloadFileCompleted, AddressOf DlUpdateComplete
-                Dim updateuri2 As New Uri(strvsplit.GetValue(1).ToString.Trim)
+                Dim zipuri As New Uri(strvsplit.GetValue(1).ToString.Trim)
                 Try
-                    updateClient.DownloadFileAsync(updateuri2, zipped_update_path)
+                    updateClient.DownloadFileAsync(zipuri, zipped_update_path)
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Critical)
                 End Try

@@ -37,8 +37,8 @@ Public Class icon_form
 
         Me.Size = New Size(64, 64)
 
-        Dim original2 As Image
-        original2 = ICapture.Window(Me.Handle)
+        Dim capture As Image
+        capture = ICapture.Window(Me.Handle)
 
        
 
@@ -46,59 +46,59 @@ Public Class icon_form
 
         Dim check As Boolean
 
-        ' GaussianBlur is called nine times on original2 with weight 4. Invalidate runs only when
-        ' a call reports success, and original2 is the final background.
-        check = BitmapFilter.GaussianBlur(original2, 4)
+        ' GaussianBlur is called nine times on capture with weight 4. Invalidate runs only when
+        ' a call reports success, and capture is the final background.
+        check = BitmapFilter.GaussianBlur(capture, 4)
         If check Then
             Me.Invalidate()
         End If
-        Me.BackgroundImage = original2
+        Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(original2, 4)
+        check = BitmapFilter.GaussianBlur(capture, 4)
         If check Then
             Me.Invalidate()
         End If
-        Me.BackgroundImage = original2
+        Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(original2, 4)
+        check = BitmapFilter.GaussianBlur(capture, 4)
         If check Then
             Me.Invalidate()
         End If
-        check = BitmapFilter.GaussianBlur(original2, 4)
+        check = BitmapFilter.GaussianBlur(capture, 4)
         If check Then
             Me.Invalidate()
         End If
-        Me.BackgroundImage = original2
+        Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(original2, 4)
+        check = BitmapFilter.GaussianBlur(capture, 4)
         If check Then
             Me.Invalidate()
         End If
-        Me.BackgroundImage = original2
+        Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(original2, 4)
+        check = BitmapFilter.GaussianBlur(capture, 4)
         If check Then
             Me.Invalidate()
         End If
-        Me.BackgroundImage = original2
+        Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(original2, 4)
+        check = BitmapFilter.GaussianBlur(capture, 4)
         If check Then
             Me.Invalidate()
         End If
-        Me.BackgroundImage = original2
+        Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(original2, 4)
+        check = BitmapFilter.GaussianBlur(capture, 4)
         If check Then
             Me.Invalidate()
         End If
-        Me.BackgroundImage = original2
+        Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(original2, 4)
+        check = BitmapFilter.GaussianBlur(capture, 4)
         If check Then
             Me.Invalidate()
         End If
-        Me.BackgroundImage = original2
+        Me.BackgroundImage = capture
 
     End Sub
 
@@ -240,10 +240,10 @@ Public Class icon_form
             Me.Invalidate()
             ' Opacity is 0 only while the capture is taken and is restored right after.
             Me.Opacity = 0
-            Dim original3 As Image = ICapture.Window(Me.Handle)
+            Dim capture As Image = ICapture.Window(Me.Handle)
             Me.Opacity = 1
             If Me.BackgroundImage IsNot Nothing Then Me.BackgroundImage.Dispose()
-            Me.BackgroundImage = original3
+            Me.BackgroundImage = capture
         Else
             Me.Invalidate()
         End If

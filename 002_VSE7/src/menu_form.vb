@@ -32,7 +32,7 @@ Public Class menu_form
     ''' While True, Deactivate leaves the menu open. Search sets it so focus changes during typing
     ''' do not hide the menu. MouseMove clears it again when no search is active.
     ''' </summary>
-    Public s As Boolean
+    Public keepopen As Boolean
     Dim apprater As New HighScores()
     Dim ratedapp As HighScores.HighScore
     ''' <summary>
@@ -231,10 +231,10 @@ Public Class menu_form
     End Sub
     ''' <summary>
     ''' Returns every view to its default so the next opening starts from the pinned list and an
-    ''' empty search. Nothing is reset while s is True.
+    ''' empty search. Nothing is reset while keepopen is True.
     ''' </summary>
     Private Sub menu_form_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
-        If Not s Then
+        If Not keepopen Then
             splash.visibility = False
             allprogfunction = "allprog"
             TreeView1.Visible = False
@@ -628,9 +628,9 @@ Public Class menu_form
     End Sub
     Private Sub menu_form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         If Not issearching Then
-            ' Clearing s lets the next Deactivate hide the menu once the user is back on the form
-            ' outside a search.
-            s = False
+            ' Clearing keepopen lets the next Deactivate hide the menu once the user is back on the
+            ' form outside a search.
+            keepopen = False
         End If
         If iconform.firstrun Then
             iconform.firstrun = False
@@ -1047,7 +1047,7 @@ Public Class menu_form
             TextBox1.Text = "Start search"
         Else
             If Not issearching Then
-                s = False
+                keepopen = False
             End If
         End If
     End Sub
@@ -1120,18 +1120,18 @@ Public Class menu_form
             ' carriage return, is used. Every line after the first keeps a leading line feed, and
             ' the Trim calls below strip it. Without Trim, the paths would not match existing
             ' files.
-            Dim shilds As String() = pinnedprogstext.Split(vbNewLine)
+            Dim lines As String() = pinnedprogstext.Split(vbNewLine)
 
-            For Each shild As String In shilds
-                If Not shild.Trim = Nothing Then
-                    If My.Computer.FileSystem.FileExists(shild.Trim) Then
+            For Each line As String In lines
+                If Not line.Trim = Nothing Then
+                    If My.Computer.FileSystem.FileExists(line.Trim) Then
                         Dim pp1 As New pinnedbutton1
-                        pp1.path = shild.Trim
-                        pp1.ico = System.Drawing.Icon.ExtractAssociatedIcon(shild.Trim)
+                        pp1.path = line.Trim
+                        pp1.ico = System.Drawing.Icon.ExtractAssociatedIcon(line.Trim)
                         AddHandler pp1.MouseHover, AddressOf HideAllSelectionOnMouseHover
                         pp1.pinned = True
                         FlowLayoutPanel1.Controls.Add(pp1)
-                        PinnedProgs.Add(shild.Trim)
+                        PinnedProgs.Add(line.Trim)
                     End If
                 End If
             Next
@@ -1223,11 +1223,11 @@ Public Class menu_form
             ' The file is split on the carriage return only, as in GetPinnedProgs, so each line is
             ' trimmed of the line feed before it. Each non-empty line must read path;score, or
             ' GetValue(1) throws.
-            Dim shilds As String() = countstoragetxt.Split(vbNewLine)
+            Dim lines As String() = countstoragetxt.Split(vbNewLine)
 
-            For Each shild As String In shilds
-                If Not shild.Trim = Nothing Then
-                    Dim data As String() = shild.Trim.Split(";")
+            For Each line As String In lines
+                If Not line.Trim = Nothing Then
+                    Dim data As String() = line.Trim.Split(";")
                     apprater.AddScore(data.GetValue(0), data.GetValue(1))
                     c = 1
                 End If
@@ -1354,7 +1354,7 @@ Public Class menu_form
             search_bgworker.CancelAsync()
             iconform.Visible = False
             Timer1.Start()
-            s = True
+            keepopen = True
             Me.Activate()
         End If
         If Not TextBox1.Text = "Start search" And Not TextBox1.Text = Nothing And issearching Then
@@ -1370,12 +1370,12 @@ Public Class menu_form
             search_bgworker.CancelAsync()
             iconform.Visible = False
             Timer1.Start()
-            s = True
+            keepopen = True
             Me.Activate()
         End If
         ' And binds tighter than Or, so this reads: Text is the placeholder, Or (Text is empty And
         ' issearching). Writing "Start search" always runs this reset, even with no search active,
-        ' and the reset ends with s = True and Activate.
+        ' and the reset ends with keepopen = True and Activate.
         If TextBox1.Text = "Start search" Or TextBox1.Text = Nothing And issearching Then
             Try
                 If isallprog Then
@@ -1396,7 +1396,7 @@ Public Class menu_form
                 If iform_vis Then iconform.Visible = True
                 Me.Focus()
                 Me.Activate()
-                s = True
+                keepopen = True
             Catch ex As Exception
 
             End Try
@@ -1405,7 +1405,7 @@ Public Class menu_form
 #End Region
 #Region "Searchcode"
 
-    Private Sub mh(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub searchresult_MouseHover(ByVal sender As Object, ByVal e As EventArgs)
         allproghovered = False
         Me.Invalidate(New Rectangle(12, 478, 377, 26))
     End Sub
@@ -1437,7 +1437,7 @@ Public Class menu_form
                         pic.Tag = GetLNKTargetPath(filename.FullName)
                         pic.Visible = True
 
-                        AddHandler pic.MouseHover, AddressOf mh
+                        AddHandler pic.MouseHover, AddressOf searchresult_MouseHover
                         searchpanel.Controls.Add(pic)
 
 
@@ -1458,7 +1458,7 @@ Public Class menu_form
                         pic.Tag = GetLNKTargetPath(filename.FullName)
                         pic.Visible = True
 
-                        AddHandler pic.MouseHover, AddressOf mh
+                        AddHandler pic.MouseHover, AddressOf searchresult_MouseHover
                         searchpanel.Controls.Add(pic)
 
 
@@ -1494,7 +1494,7 @@ Public Class menu_form
                         pic.Tag = filename.FullName
                         pic.Visible = True
 
-                        AddHandler pic.MouseHover, AddressOf mh
+                        AddHandler pic.MouseHover, AddressOf searchresult_MouseHover
                         searchpanel.Controls.Add(pic)
 
 
@@ -1514,7 +1514,7 @@ Public Class menu_form
                         pic.Tag = filename.FullName
                         pic.Visible = True
 
-                        AddHandler pic.MouseHover, AddressOf mh
+                        AddHandler pic.MouseHover, AddressOf searchresult_MouseHover
                         searchpanel.Controls.Add(pic)
 
 
@@ -1549,7 +1549,7 @@ Public Class menu_form
                         pic.Tag = filename.FullName
                         pic.Visible = True
 
-                        AddHandler pic.MouseHover, AddressOf mh
+                        AddHandler pic.MouseHover, AddressOf searchresult_MouseHover
                         searchpanel.Controls.Add(pic)
 
 
@@ -1569,7 +1569,7 @@ Public Class menu_form
                         pic.Tag = filename.FullName
                         pic.Visible = True
 
-                        AddHandler pic.MouseHover, AddressOf mh
+                        AddHandler pic.MouseHover, AddressOf searchresult_MouseHover
                         searchpanel.Controls.Add(pic)
 
 
@@ -1855,7 +1855,7 @@ Public Class menu_form
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         ' End stops the process at once and no later close events run, so the hook is removed
         ' before it.
-        splash.h.RemoveHook(True)
+        splash.mousehook.RemoveHook(True)
         Me.Dispose()
         End
     End Sub

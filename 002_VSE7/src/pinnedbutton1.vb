@@ -111,14 +111,14 @@ Public Class pinnedbutton1
         Using icobmp As Bitmap = ico.ToBitmap
             e.Graphics.DrawImage(icobmp, 2, 2, 36, 36)
         End Using
-        Dim txta As String = fversion.FileDescription
+        Dim description As String = fversion.FileDescription
         ' Without a file description, the file name minus its extension is shown, e.g. notepad.exe
         ' gives notepad.
-        If txta = Nothing Then
+        If description = Nothing Then
             Dim finfo As New IO.FileInfo(path)
-            txta = Replace(finfo.Name, finfo.Extension, "")
+            description = Replace(finfo.Name, finfo.Extension, "")
         End If
-        e.Graphics.DrawString(txta, Me.Font, Brushes.Black, 42, 12)
+        e.Graphics.DrawString(description, Me.Font, Brushes.Black, 42, 12)
         fso.Dispose()
         If pinhovered = True Then
             Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\pin.png")

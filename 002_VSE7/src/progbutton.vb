@@ -30,14 +30,14 @@ Public Class progbutton
         ' paint.
         Dim fversion As FileVersionInfo = FileVersionInfo.GetVersionInfo(path)
         ' Regular-weight copy of the bold control font, used for the description line.
-        Dim fso As Font = New Font(Me.Font.FontFamily, Me.Font.Size, FontStyle.Regular, Me.Font.Unit)
+        Dim descfont As Font = New Font(Me.Font.FontFamily, Me.Font.Size, FontStyle.Regular, Me.Font.Unit)
         Using icobmp As Bitmap = ico.ToBitmap
             e.Graphics.DrawImage(icobmp, 2, 2, 36, 36)
         End Using
         e.Graphics.DrawString(txt, Me.Font, Brushes.Black, 42, 3)
-        Dim txta As String = fversion.FileDescription
-        e.Graphics.DrawString(txta, fso, Brushes.Gray, 42, 18)
-        fso.Dispose()
+        Dim description As String = fversion.FileDescription
+        e.Graphics.DrawString(description, descfont, Brushes.Gray, 42, 18)
+        descfont.Dispose()
     End Sub
 
     Private Sub progbutton_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -9,7 +9,7 @@ Public Class resultpanel
 
     Private Sub resultpanel_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
         If Me.Tag <> Nothing Then
-            menu_form.s = False
+            menu_form.keepopen = False
             Process.Start(Me.Tag)
         End If
     End Sub

@@ -7,7 +7,7 @@ Public NotInheritable Class splash
     Private Declare Ansi Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpsz1 As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpsz2 As String) As Integer
     Dim tWnd As IntPtr = 0
     Dim bWnd As IntPtr = 0
-    Public WithEvents h As New LLMouseHook
+    Public WithEvents mousehook As New LLMouseHook
     Public visibility As Boolean
 
     Private Sub splash_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -22,12 +22,12 @@ Public NotInheritable Class splash
         End If
         ' bWnd is set before the hook starts, so the handlers compare against it from the first
         ' click.
-        h.InstallHook(True)
+        mousehook.InstallHook(True)
         Me.Visible = False
         Timer1.Start()
     End Sub
 
-    Private Sub h_mu(ByVal sender As System.IntPtr, ByVal e As LLMouseEventArgs) Handles h.MouseUp
+    Private Sub mousehook_MouseUp(ByVal sender As System.IntPtr, ByVal e As LLMouseEventArgs) Handles mousehook.MouseUp
         If (sender = bWnd) Then
             e.Handled = True
             ' The visibility flag, not menu_form.Visible, decides the toggle; hiding also hides
@@ -44,7 +44,7 @@ Public NotInheritable Class splash
         End If
     End Sub
 
-    Private Sub h_md(ByVal sender As System.IntPtr, ByVal e As LLMouseEventArgs) Handles h.MouseDown
+    Private Sub mousehook_MouseDown(ByVal sender As System.IntPtr, ByVal e As LLMouseEventArgs) Handles mousehook.MouseDown
         If sender = bWnd Then
             e.Handled = True
         End If

@@ -7,17 +7,17 @@ Public Class titlepanel
     ''' <summary>
     ''' MouseHover fires only after the pointer rests, so the highlight appears with a delay.
     ''' </summary>
-    Private Sub resultpanel_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseHover
+    Private Sub titlepanel_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseHover
         Me.hovered = True
         Me.Invalidate()
     End Sub
 
-    Private Sub resultpanel_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
+    Private Sub titlepanel_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
         Me.hovered = False
         Me.Invalidate()
     End Sub
 
-    Private Sub resultpanel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub titlepanel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Dim cline As Color = Color.FromArgb(255, 216, 224, 239)
         Dim cfont As Color = Color.FromArgb(255, 2, 21, 113)
         If Me.hovered Then
@@ -37,7 +37,7 @@ Public Class titlepanel
         p1.Dispose()
     End Sub
 
-    Private Sub resultpanel_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub titlepanel_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
     End Sub
 End Class

@@ -231,7 +231,7 @@ Public Class MenuFormTests
         Directory.CreateDirectory(Path.Combine(menu.AllProgPath, "Accessories", "System Tools"))
         NewShortcut("Notepad", NewProgram("notepad"), menu.AllProgPath)
         ' splash's handler of the mouse hook; no window is there (0), as FindWindow finds no button.
-        Dim click As MethodInfo = GetType(splash).GetMethod("h_mu", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim click As MethodInfo = GetType(splash).GetMethod("mousehook_MouseUp", BindingFlags.Instance Or BindingFlags.NonPublic)
         Dim hook As splash = Global.VSE7.My.MyProject.Forms.splash
 
         click.Invoke(hook, New Object() {IntPtr.Zero, New WindowsHookLib.LLMouseEventArgs})

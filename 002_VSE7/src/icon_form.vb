@@ -37,67 +37,37 @@ Public Class icon_form
 
         Me.Size = New Size(64, 64)
 
-        Dim capture As Image
-        capture = ICapture.Window(Me.Handle)
+        Dim capture As Image = ICapture.Window(Me.Handle)
 
        
 
-        Me.BackgroundImage = CType(ICapture.Window(Me.Handle), System.Drawing.Image)
-
-        Dim check As Boolean
+        Me.BackgroundImage = ICapture.Window(Me.Handle)
 
         ' GaussianBlur is called nine times on capture with weight 4. Invalidate runs only when
         ' a call reports success, and capture is the final background.
-        check = BitmapFilter.GaussianBlur(capture, 4)
-        If check Then
-            Me.Invalidate()
-        End If
+        If BitmapFilter.GaussianBlur(capture, 4) Then Me.Invalidate()
         Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(capture, 4)
-        If check Then
-            Me.Invalidate()
-        End If
+        If BitmapFilter.GaussianBlur(capture, 4) Then Me.Invalidate()
         Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(capture, 4)
-        If check Then
-            Me.Invalidate()
-        End If
-        check = BitmapFilter.GaussianBlur(capture, 4)
-        If check Then
-            Me.Invalidate()
-        End If
+        If BitmapFilter.GaussianBlur(capture, 4) Then Me.Invalidate()
+        If BitmapFilter.GaussianBlur(capture, 4) Then Me.Invalidate()
         Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(capture, 4)
-        If check Then
-            Me.Invalidate()
-        End If
+        If BitmapFilter.GaussianBlur(capture, 4) Then Me.Invalidate()
         Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(capture, 4)
-        If check Then
-            Me.Invalidate()
-        End If
+        If BitmapFilter.GaussianBlur(capture, 4) Then Me.Invalidate()
         Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(capture, 4)
-        If check Then
-            Me.Invalidate()
-        End If
+        If BitmapFilter.GaussianBlur(capture, 4) Then Me.Invalidate()
         Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(capture, 4)
-        If check Then
-            Me.Invalidate()
-        End If
+        If BitmapFilter.GaussianBlur(capture, 4) Then Me.Invalidate()
         Me.BackgroundImage = capture
 
-        check = BitmapFilter.GaussianBlur(capture, 4)
-        If check Then
-            Me.Invalidate()
-        End If
+        If BitmapFilter.GaussianBlur(capture, 4) Then Me.Invalidate()
         Me.BackgroundImage = capture
 
     End Sub

@@ -145,18 +145,15 @@ Public Class menu_form
                 ' Hidden + Directory is 4 + 2 + 16 = 22. Any other combination counts as a file.
                 If Not fi.Attributes = FileAttributes.Directory And Not fi.Attributes = FileAttributes.System + FileAttributes.Hidden + FileAttributes.Directory Then
                     If My.Computer.FileSystem.FileExists(fi.FullName) Then
-                        Dim icon As Icon = System.Drawing.Icon.ExtractAssociatedIcon(linkb.TargetPath)
-                        Return icon
+                        Return System.Drawing.Icon.ExtractAssociatedIcon(linkb.TargetPath)
                     End If
                 Else
                     If My.Computer.FileSystem.FileExists(fi.FullName) Then
-                        Dim ld As Icon = My.Resources.folder_icon
-                        Return ld
+                        Return My.Resources.folder_icon
                     End If
                 End If
             Else
-                Dim ld As Icon = My.Resources.folder_icon
-                Return ld
+                Return My.Resources.folder_icon
             End If
         End If
     End Function
@@ -501,8 +498,7 @@ Public Class menu_form
                 ' While searching, this row becomes a web search. The text is escaped before it
                 ' replaces TEST, so "a b" is sent as "a%20b".
                 If Not issearching Then
-                    Dim wsh As New Object
-                    wsh = CreateObject("Shell.Application")
+                    Dim wsh As Object = CreateObject("Shell.Application")
                     wsh.FileRun()
                 Else
                     Dim target As String
@@ -1248,9 +1244,6 @@ Public Class menu_form
                 b = True
             End If
         Next
-        If Not b Then
-            b = False
-        End If
         Return b
     End Function
     ''' <summary>
@@ -1258,7 +1251,6 @@ Public Class menu_form
     ''' return from IncreaseScore leads to a new entry with score 1.
     ''' </summary>
     Public Sub RateApp(ByVal path As String)
-        GetLNKTargetPath(path)
         If Not GetLNKTargetPath(path) = GetDefaultBrowserPath() And Not GetLNKTargetPath(path) = GetDefaultMailerPath() Then
             If Not apprater.IncreaseScore(path) <> 0 Then
                 apprater.AddScore(path, 1)
@@ -1283,9 +1275,7 @@ Public Class menu_form
     ''' Folders expand on a single click.
     ''' </summary>
     Private Sub TreeView1_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TreeView1.NodeMouseClick
-        Dim node As New TreeNode
-        node = New TreeNode
-        node = TreeView1.GetNodeAt(e.Location)
+        Dim node As TreeNode = TreeView1.GetNodeAt(e.Location)
         TreeView1.SelectedNode = node
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If Not node.Tag = "d" Then
@@ -1420,7 +1410,7 @@ Public Class menu_form
             Me.Invoke(New MethodInvoker(AddressOf AccessControl))
         Else
 
-            If coll.Count > 0 And coll.Count >= 1 Then
+            If coll.Count > 0 Then
                 AddProgTitle()
             End If
             If coll.Count >= 5 Then
@@ -1480,7 +1470,7 @@ Public Class menu_form
             Me.Invoke(New MethodInvoker(AddressOf AccessControl2))
         Else
 
-            If dcoll.Count > 0 And dcoll.Count >= 1 Then
+            If dcoll.Count > 0 Then
                 AddDocTitle()
             End If
             If dcoll.Count >= 5 Then
@@ -1535,7 +1525,7 @@ Public Class menu_form
             Me.Invoke(New MethodInvoker(AddressOf AccessControl3))
         Else
 
-            If favcoll.Count > 0 And favcoll.Count >= 1 Then
+            If favcoll.Count > 0 Then
                 AddFavTitle()
             End If
             If favcoll.Count >= 3 Then
@@ -1620,7 +1610,6 @@ Public Class menu_form
         ' AllProgPath. For example, "note" matches "Notepad.lnk". If GetFiles throws,
         ' AccessControl is skipped for this run.
         For Each foundFile As String In My.Computer.FileSystem.GetFiles(AllProgPath, FileIO.SearchOption.SearchAllSubDirectories, "*" & TextBox1.Text & "*.*")
-            Dim filename As New FileInfo(foundFile)
             coll.Add(foundFile)
         Next
         If search_bgworker.CancellationPending Then

@@ -18,8 +18,7 @@ Public Class pinnedbutton1
             System.Diagnostics.Process.Start(path)
         Else
             If pinned = False Then
-                Dim pb As New pinnedbutton1
-                pb = DirectCast(sender, pinnedbutton1)
+                Dim pb As pinnedbutton1 = DirectCast(sender, pinnedbutton1)
                 ' The newly pinned tile goes to position 2 in the panel, ahead of earlier pins.
                 menu_form.FlowLayoutPanel1.Controls.SetChildIndex(pb, 2)
                 pinned = True
@@ -37,14 +36,12 @@ Public Class pinnedbutton1
                 ' This runs only when the count reaches exactly 7. It then removes whatever
                 ' control sits at index 9.
                 If menu_form.PinnedProgs.Count = 7 Then
-                    Dim lastd As New diver
                     With menu_form.FlowLayoutPanel1.Controls
                         .RemoveAt(9)
                     End With
                 End If
             Else
-                Dim pnb As New pinnedbutton1
-                pnb = DirectCast(sender, pinnedbutton1)
+                Dim pnb As pinnedbutton1 = DirectCast(sender, pinnedbutton1)
                 menu_form.FlowLayoutPanel1.Controls.SetChildIndex(pnb, 9)
                 pinned = False
                 ' j tracks the 1-based position that Collection.Remove expects. Paths match after
@@ -107,7 +104,6 @@ Public Class pinnedbutton1
         End If
         ' GetVersionInfo throws if path does not name an existing file.
         Dim fversion As FileVersionInfo = FileVersionInfo.GetVersionInfo(path)
-        Dim fso As Font = New Font(Me.Font.FontFamily, Me.Font.Size, FontStyle.Regular, Me.Font.Unit)
         Using icobmp As Bitmap = ico.ToBitmap
             e.Graphics.DrawImage(icobmp, 2, 2, 36, 36)
         End Using
@@ -119,7 +115,6 @@ Public Class pinnedbutton1
             description = Replace(finfo.Name, finfo.Extension, "")
         End If
         e.Graphics.DrawString(description, Me.Font, Brushes.Black, 42, 12)
-        fso.Dispose()
         If pinhovered = True Then
             Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\pin.png")
                 e.Graphics.DrawImage(skinimg, Me.Width - 27, 0, 27, Me.Height)

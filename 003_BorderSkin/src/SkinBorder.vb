@@ -16,16 +16,16 @@ Public Class SkinBorder
         hWndParent = hWnd                                                                                           'Set hWndParent To hWnd
         ' The border cursor shows only when the parent is resizable. Otherwise the default cursor
         ' stays.
-        If CBool(WinAPI.GetWindowLong(hWndParent, WinAPI.GwlStyle) And WinAPI.WindowStyles.WS_SIZEFRAME) Then       'Set cursor types
+        If CBool(WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_STYLE) And WinAPI.WindowStyles.WS_SIZEFRAME) Then       'Set cursor types
             Me.Cursor = CursorsType
         End If
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None                                                                                                                         'No borders
         ' Replaces the whole style rather than adding to it, so no caption, frame or child style
         ' is left.
-        WinAPI.SetWindowLong(Me.Handle, WinAPI.GwlStyle, New IntPtr(WinAPI.WindowStyles.WS_POPUP))                                                                                       'No parent Forms
+        WinAPI.SetWindowLong(Me.Handle, WinAPI.GWL_STYLE, New IntPtr(WinAPI.WindowStyles.WS_POPUP))                                                                                       'No parent Forms
         ' Layered is needed for UpdateLayeredWindow. Tool window keeps the overlay off the
         ' taskbar.
-        WinAPI.SetWindowLong(Me.Handle, WinAPI.GwlExStyle, New IntPtr(WinAPI.ExtendedWindowStyles.WS_EX_LAYERED Or WinAPI.ExtendedWindowStyles.WS_EX_TOOLWINDOW Or WinAPI.ExtendedWindowStyles.WS_EX_NOPARENTNOTIFY))   'Set NoParentNotify, Layered, NotShowsInTaskBar styles
+        WinAPI.SetWindowLong(Me.Handle, WinAPI.GWL_EXSTYLE, New IntPtr(WinAPI.ExtendedWindowStyles.WS_EX_LAYERED Or WinAPI.ExtendedWindowStyles.WS_EX_TOOLWINDOW Or WinAPI.ExtendedWindowStyles.WS_EX_NOPARENTNOTIFY))   'Set NoParentNotify, Layered, NotShowsInTaskBar styles
         ' Owned windows stay above their owner in z-order and hide when the owner is minimized.
         WinAPI.SetWindowLong(Me.Handle, -8, hWnd)                                                                                                                                       'Sets the Owner for this form to the designated parent form
 

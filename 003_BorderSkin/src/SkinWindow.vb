@@ -92,7 +92,7 @@ Public Class SkinWindow
 
         ' Set Top
         Move(rcWnd.Left + SystemInformation.FrameBorderSize.Width, _
-             rcWnd.Top + ((SystemInformation.CaptionHeight) + (WinAPI.GetSystemMetrics(WinAPI.SystemMatrix.CXDLGFRAME) - Skin.MaximizedTopImg.Height)), _
+             rcWnd.Top + ((SystemInformation.CaptionHeight) + (WinAPI.GetSystemMetrics(WinAPI.SystemMetric.CXDLGFRAME) - Skin.MaximizedTopImg.Height)), _
              rcWnd.Width - (SystemInformation.FrameBorderSize.Width * 2), _
              rcWnd.Height - (SystemInformation.FrameBorderSize.Height))
     End Sub
@@ -113,12 +113,12 @@ Public Class SkinWindow
         ParentBorder(ParentBorderFlags.Remove)
 
         ' Set Top
-        Move(rcWnd.Left - Skin.LeftImg.Width + WinAPI.GetSystemMetrics(WinAPI.SystemMatrix.CXDLGFRAME), _
+        Move(rcWnd.Left - Skin.LeftImg.Width + WinAPI.GetSystemMetrics(WinAPI.SystemMetric.CXDLGFRAME), _
         rcWnd.Top + ((SystemInformation.CaptionHeight) + _
-        (WinAPI.GetSystemMetrics(WinAPI.SystemMatrix.CXDLGFRAME) - Skin.TopImg.Height)), _
-        rcWnd.Width + Skin.LeftImg.Width - WinAPI.GetSystemMetrics(WinAPI.SystemMatrix.CXDLGFRAME) + _
-        (Skin.RightImg.Width - WinAPI.GetSystemMetrics(WinAPI.SystemMatrix.CXDLGFRAME)), _
-        rcWnd.Height - ((SystemInformation.CaptionHeight) + (WinAPI.GetSystemMetrics(WinAPI.SystemMatrix.CXDLGFRAME) - Skin.TopImg.Height)) + (Skin.BottomImg.Height - WinAPI.GetSystemMetrics(WinAPI.SystemMatrix.CXDLGFRAME)))
+        (WinAPI.GetSystemMetrics(WinAPI.SystemMetric.CXDLGFRAME) - Skin.TopImg.Height)), _
+        rcWnd.Width + Skin.LeftImg.Width - WinAPI.GetSystemMetrics(WinAPI.SystemMetric.CXDLGFRAME) + _
+        (Skin.RightImg.Width - WinAPI.GetSystemMetrics(WinAPI.SystemMetric.CXDLGFRAME)), _
+        rcWnd.Height - ((SystemInformation.CaptionHeight) + (WinAPI.GetSystemMetrics(WinAPI.SystemMetric.CXDLGFRAME) - Skin.TopImg.Height)) + (Skin.BottomImg.Height - WinAPI.GetSystemMetrics(WinAPI.SystemMetric.CXDLGFRAME)))
     End Sub
     Public Sub Move(ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer)
         Update(ImgState.Activate, X, Y, Width, Height)
@@ -225,9 +225,9 @@ Public Class SkinWindow
     End Sub
 
     Private Sub LayeredUpdate(ByVal hWnd As IntPtr, ByVal Pos As Point, ByVal SrcRect As Rectangle)
-        ' Source and destination are the same buffer DC. Flag 2 is ULW_ALPHA, so pBlend's alpha
-        ' applies and the zero colour key is ignored.
-        WinAPI.UpdateLayeredWindow(hWnd, Skin.Buffer.DC, Pos, New Size(SrcRect.Width, SrcRect.Height), Skin.Buffer.DC, New Point(SrcRect.X, SrcRect.Y), 0, Skin.Buffer.pBlend, 2)
+        ' Source and destination are the same buffer DC. With ULW_ALPHA, pBlend's alpha applies and
+        ' the zero colour key is ignored.
+        WinAPI.UpdateLayeredWindow(hWnd, Skin.Buffer.DC, Pos, New Size(SrcRect.Width, SrcRect.Height), Skin.Buffer.DC, New Point(SrcRect.X, SrcRect.Y), 0, Skin.Buffer.pBlend, WinAPI.ULW_ALPHA)
     End Sub
 
     ' Properties
@@ -258,11 +258,11 @@ Public Class SkinWindow
         ' Wm_GetIcon
         Dim hIcon As IntPtr = WinAPI.SendMessage(hWndParent, WinAPI.WM_GETICON, IntPtr.Zero, IntPtr.Zero)
         ' ICON_BIG
-        If hIcon = IntPtr.Zero Then hIcon = WinAPI.SendMessage(hWndParent, WinAPI.WM_GETICON, New IntPtr(1), IntPtr.Zero)
+        If hIcon = IntPtr.Zero Then hIcon = WinAPI.SendMessage(hWndParent, WinAPI.WM_GETICON, New IntPtr(WinAPI.ICON_BIG), IntPtr.Zero)
         ' GetClassLong GCL_HICONSM
         If hIcon = IntPtr.Zero Then hIcon = WinAPI.GetClassLong(hWndParent, -34)
         ' WM_QUERYDRAGICON
-        If hIcon = IntPtr.Zero Then hIcon = WinAPI.SendMessage(hWndParent, WinAPI.WM_QUERYDRAGICON, New IntPtr(1), IntPtr.Zero)
+        If hIcon = IntPtr.Zero Then hIcon = WinAPI.SendMessage(hWndParent, WinAPI.WM_QUERYDRAGICON, New IntPtr(WinAPI.ICON_BIG), IntPtr.Zero)
         ' Icon.FromHandle does not take ownership. The handle still belongs to the parent window
         ' or its class.
         If hIcon <> IntPtr.Zero Then Icon = Drawing.Icon.FromHandle(hIcon)

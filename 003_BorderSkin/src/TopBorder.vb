@@ -35,17 +35,17 @@ Public Class TopBorder
         ' These flags are read once, here, so later style changes on the parent are not picked up.
         ' Only the maximized state is read again, on every hit test.
         With ParentBtns
-            .HelpBox = CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GwlExStyle) And WinAPI.ExtendedWindowStyles.WS_EX_CONTEXTHELP))
-            .MinBox = CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GwlStyle) And WinAPI.WindowStyles.WS_MINIMIZEBOX))
-            .MaxBox = CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GwlStyle) And WinAPI.WindowStyles.WS_MAXIMIZEBOX))
-            .ResBox = CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GwlStyle) And WinAPI.WindowStyles.WS_MAXIMIZE))
+            .HelpBox = CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_EXSTYLE) And WinAPI.ExtendedWindowStyles.WS_EX_CONTEXTHELP))
+            .MinBox = CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_STYLE) And WinAPI.WindowStyles.WS_MINIMIZEBOX))
+            .MaxBox = CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_STYLE) And WinAPI.WindowStyles.WS_MAXIMIZEBOX))
+            .ResBox = CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_STYLE) And WinAPI.WindowStyles.WS_MAXIMIZE))
         End With
     End Sub
 
     Public Sub TopMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
         ' The maximized state is read fresh on each hit test, so the skin can show Max or Restore
         ' to match the parent.
-        Dim Test As Globals.BtnTest = Skin.HitTest(e.Location, Me.Pos.Size, Me.ParentBtns, CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GwlStyle) And WinAPI.WindowStyles.WS_MAXIMIZE)))    'Get border HitTest
+        Dim Test As Globals.BtnTest = Skin.HitTest(e.Location, Me.Pos.Size, Me.ParentBtns, CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_STYLE) And WinAPI.WindowStyles.WS_MAXIMIZE)))    'Get border HitTest
 
         If e.Button = Windows.Forms.MouseButtons.Left Then                                                                                                                              'Check if left mouse button
             If e.Clicks = 2 Then                                                                                                                                                        'Check for doubleclick
@@ -88,7 +88,7 @@ Public Class TopBorder
         RaiseEvent BtnStateChanged()                                                                                                                'Fire ViewBtnState
         ' The hit test is taken where the mouse is released, not where it was pressed. Release
         ' over another button runs that button, and release over empty caption runs nothing.
-        Dim Test As Globals.BtnTest = Skin.HitTest(e.Location, Me.Pos.Size, ParentBtns, CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GwlStyle) And WinAPI.WindowStyles.WS_MAXIMIZE))) ' Save for future use
+        Dim Test As Globals.BtnTest = Skin.HitTest(e.Location, Me.Pos.Size, ParentBtns, CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_STYLE) And WinAPI.WindowStyles.WS_MAXIMIZE))) ' Save for future use
 
         If e.Button = Windows.Forms.MouseButtons.Left Then                                                                                          'Check if left mouse button
             WinAPI.ReleaseCapture()                                                                                                                 'Release mouse capture
@@ -135,7 +135,7 @@ Public Class TopBorder
     End Sub
 
     Public Sub TopMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseMove
-        Dim Test As Globals.BtnTest = Skin.HitTest(Me.PointToClient(Cursor.Position), Me.Pos.Size, Me.ParentBtns, CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GwlStyle) And WinAPI.WindowStyles.WS_MAXIMIZE))) 'Get new HitTest
+        Dim Test As Globals.BtnTest = Skin.HitTest(Me.PointToClient(Cursor.Position), Me.Pos.Size, Me.ParentBtns, CBool((WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_STYLE) And WinAPI.WindowStyles.WS_MAXIMIZE))) 'Get new HitTest
 
         ' While pressed, the button keeps its Pressed state and only the target under the cursor
         ' is updated, until the mouse is released.

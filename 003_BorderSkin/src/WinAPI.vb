@@ -20,7 +20,7 @@ Public Class WinAPI
     Public Declare Auto Function IsWindowVisible Lib "user32" (ByVal hWnd As IntPtr) As Boolean
     Public Declare Auto Function GetWindowThreadProcessId Lib "user32" (ByVal hWnd As IntPtr, ByRef lpdwProcessId As Integer) As Integer
     Public Declare Auto Function GetDesktopWindow Lib "user32" () As IntPtr
-    Public Declare Auto Function GetSystemMetrics Lib "user32" (ByVal nIndex As SystemMatrix) As Integer
+    Public Declare Auto Function GetSystemMetrics Lib "user32" (ByVal nIndex As SystemMetric) As Integer
     Public Declare Auto Function ReleaseCapture Lib "user32" () As Boolean
     Public Declare Auto Function SetWindowRgn Lib "user32" (ByVal hWnd As IntPtr, ByVal hRgn As IntPtr, ByVal bRedraw As Boolean) As Integer
     Public Declare Auto Function AnimateWindow Lib "user32" (ByVal hWnd As IntPtr, ByVal dwTime As Integer, ByVal dwFlags As Integer) As Boolean
@@ -109,7 +109,7 @@ Public Class WinAPI
         WS_EX_LAYERED = &H80000
     End Enum
 
-    Public Enum SystemMatrix As Integer
+    Public Enum SystemMetric As Integer
         CXDLGFRAME = 7
     End Enum
 
@@ -132,11 +132,7 @@ Public Class WinAPI
     Public Const SC_MINIMIZE As Integer = &HF020
     Public Const ICON_BIG As Integer = 1
     Public Const GWL_STYLE As Integer = -16
-    Public Const GwlStyle As Integer = GWL_STYLE
     Public Const GWL_EXSTYLE As Integer = -20
-    Public Const GwlExStyle As Integer = GWL_EXSTYLE
-    Public Const WS_MAXIMIZE As Integer = WindowStyles.WS_MAXIMIZE
-    Public Const WS_EX_TOPMOST As Integer = ExtendedWindowStyles.WS_EX_TOPMOST
     Public Const ULW_ALPHA As Integer = &H2
     Public Const AW_BLEND As Integer = &H80000
     Public Const AW_HIDE As Integer = &H10000

@@ -54,8 +54,8 @@ Public Class WindowsManager
 
         skinwin.Visible = WinAPI.IsWindowVisible(hWndParent)
         ' The masked style is nonzero when the flag is set, and that value is converted to True.
-        If WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_STYLE) And WinAPI.WS_MAXIMIZE Then skinwin.Maximize()
-        If WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_EXSTYLE) And WinAPI.WS_EX_TOPMOST Then skinwin.TopMost = True
+        If WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_STYLE) And WinAPI.WindowStyles.WS_MAXIMIZE Then skinwin.Maximize()
+        If WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_EXSTYLE) And WinAPI.ExtendedWindowStyles.WS_EX_TOPMOST Then skinwin.TopMost = True
         GlobalFunc.WinActivate(hWndParent)
         GlobalFunc.ClearMemory()
         Return SkinWindowsArray.Item(Idx)

@@ -78,15 +78,12 @@ Public Class BSSkin
     ''' created before the buttons because every SkinBtn reads its settings from it.
     ''' </summary>
     Public Sub New(ByVal SkinPath As String)
-        Dim Reflection_PNG As String
-
         ' Name is the folder name. It is compared with "Aero Explorer" case-insensitively, because
         ' of Option Compare Text.
         Name = IO.Path.GetFileName(SkinPath)
         SkinPath = CheckReqTheme(SkinPath)
         Dim SkinIni As String = IO.Path.Combine(SkinPath, "Skin.ini")
         ThemeFile = New IniFile(SkinIni)
-        Reflection_PNG = CheckOptTheme(SkinPath)
 
         Reflection = IO.File.Exists(IO.Path.Combine(SkinPath, "Reflection.png"))
         Close2 = IO.File.Exists(IO.Path.Combine(SkinPath, "Close2-Button.png"))
@@ -170,16 +167,15 @@ Public Class BSSkin
     ''' Does nothing when the skin has no Reflection.png.
     ''' </summary>
     Public Sub DrawReflection(ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer, _
-                                                                                                    ByVal Maximzied As Boolean)
+                                                                                                    ByVal Maximized As Boolean)
         If Reflection = False Then Exit Sub
         Dim Content As WinAPI.Rect
-        If Maximzied Then Content = Me.MaxContent Else Content = Me.Content
+        If Maximized Then Content = Me.MaxContent Else Content = Me.Content
         ' The reflection moves slower than the window. For example, X = 260 gives NewX = 200. The
         ' Double result is rounded to the nearest integer on assignment.
         Dim NewX As Integer = X / 1.3
         Dim NewY As Integer = Y / 1.3
         Width -= Content.Right
-        Height = Height
         ' Blackens the area first so pixels from an earlier, larger draw do not show around the
         ' new copy. Blackness ignores the source DC.
         WinAPI.BitBlt(ReflectionDC, 0, 0, Width, Height, ReflectionDC, _

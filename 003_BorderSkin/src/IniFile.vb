@@ -297,12 +297,9 @@ Imports System.Runtime.InteropServices
 
 		' The path is resolved the same way as in the shared GetString, against the current
 		' directory.
-		Dim intDefault As Integer
-
-		intDefault = [Default]
 
 		' OK, call the API with the full path of the file
-		Return GetPrivateProfileInt(Section, Key, intDefault, Path.GetFullPath(IniFileName))
+		Return GetPrivateProfileInt(Section, Key, [Default], Path.GetFullPath(IniFileName))
 	End Function
 
 #End Region

@@ -23,12 +23,12 @@ Public Class SkinBuffer
         DrawPart(Img, Img.GetState(State), New Rectangle(0, 0, Block.Width, Block.Height))
     End Sub
 	Public Sub DrawPart(ByRef Img As SkinImg, ByVal State As ImgState, ByRef Rect As Rectangle)
-		DrawPart(Img, Img.GetState(State), New Rectangle(Rect.X, Rect.Y, Rect.Width, Rect.Height))
+		DrawPart(Img, Img.GetState(State), Rect)
 	End Sub
     Public Sub DrawButton(ByRef Btn As SkinBtn, ByVal State As ImgState, ByVal BtState As BtnState, ByVal TotalWidth As Integer, Optional ByVal Maximized As Boolean = False, Optional ByVal Opacity As Byte = 255)
         Dim X As Integer = Btn.X(TotalWidth, Maximized)
         Dim Y As Integer = Btn.Y(Maximized)
-        DrawPart(Btn, Btn(State, BtState), New Rectangle(Btn.X(TotalWidth, Maximized), Btn.Y(Maximized), Btn.Width, Btn.Height), Opacity)
+        DrawPart(Btn, Btn(State, BtState), New Rectangle(X, Y, Btn.Width, Btn.Height), Opacity)
 	End Sub
 	''' <summary>
 	''' State is the source Y offset in pixels. The whole frame is stretched to Rect, and Opacity

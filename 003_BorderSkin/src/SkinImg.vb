@@ -26,9 +26,9 @@ Public Class SkinImg
         Return Height * State
     End Function
 	Private Function CreateDC(ByVal Bitmap As IntPtr) As IntPtr
-		Dim hDC, hBMPImg As IntPtr
+		Dim hDC As IntPtr
 		hDC = WinAPI.CreateCompatibleDC(IntPtr.Zero)
-		hBMPImg = WinAPI.SelectObject(hDC, Bitmap)
+		WinAPI.SelectObject(hDC, Bitmap)
 		Return hDC
 	End Function
 End Class

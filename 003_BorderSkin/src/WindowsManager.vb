@@ -48,9 +48,8 @@ Public Class WindowsManager
     ''' style and topmost style. The parent is then activated.
     ''' </summary>
     Public Function AddNew(ByVal hWndParent As IntPtr, ByVal Skin As BSSkin, Optional ByVal IsExecluded As Boolean = False) As SkinWindow
-        Dim Idx As Integer
         Dim skinwin As New SkinWindow(hWndParent, Skin, IsExecluded)
-        Idx = SkinWindowsArray.Add(skinwin)
+        SkinWindowsArray.Add(skinwin)
 
         skinwin.Visible = WinAPI.IsWindowVisible(hWndParent)
         ' The masked style is nonzero when the flag is set, and that value is converted to True.
@@ -58,7 +57,7 @@ Public Class WindowsManager
         If WinAPI.GetWindowLong(hWndParent, WinAPI.GWL_EXSTYLE) And WinAPI.ExtendedWindowStyles.WS_EX_TOPMOST Then skinwin.TopMost = True
         GlobalFunc.WinActivate(hWndParent)
         GlobalFunc.ClearMemory()
-        Return SkinWindowsArray.Item(Idx)
+        Return skinwin
     End Function
     Public Function GetSkinWindow(ByVal hWndParent As IntPtr) As SkinWindow
         Dim SkinWin As SkinWindow
@@ -268,18 +267,13 @@ Public Class WindowsManager
         Call TTSkinConvertor.Convert(fl.SelectedPath, IO.Path.Combine(My.Application.Info.DirectoryPath, "Themes\" & IO.Path.GetFileName(fl.SelectedPath)))
         RefreshSkinItems()
     End Sub
-    Private Sub BlurValueItem_MouseEnter() Handles BlurValueItem.MouseEnter
-        BlurValueItem.AutoToolTip = BlurValueItem.AutoToolTip
-    End Sub
-
     Private Sub BlurValueItem_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles BlurValueItem.KeyDown
 
         If e.KeyCode = Keys.Enter Then
-            Dim BlurVal As String = BlurValueItem.Text
             Dim value As Integer
             ' A failed parse leaves value at 0, so the > 0 test rejects it too. For example,
             ' "abc", "0" and "-3" are ignored and "8" is applied.
-            If Int32.TryParse(BlurVal, value) And value > 0 Then
+            If Int32.TryParse(BlurValueItem.Text, value) And value > 0 Then
                 Settings.BlurValue = value
                 RefreshAll()
             End If

@@ -75,7 +75,7 @@ Public Class icon_form
     Private Sub icon_form_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
         ' Account settings open only when no menu entry is hovered. Otherwise a click does nothing
         ' here.
-        If menu_form.user_hovered = False And menu_form.doc_hovered = False And menu_form.kepek_hovered = False And _
+        If menu_form.user_hovered = False And menu_form.doc_hovered = False And menu_form.pictures_hovered = False And _
             menu_form.music_hovered = False And menu_form.games_hovered = False And menu_form.rec_hovered = False And _
             menu_form.comp_hovered = False And menu_form.net_hovered = False And menu_form.connect_hovered = False And _
             menu_form.ctrl_hovered = False And menu_form.printers_hovered = False And menu_form.help_hovered = False And _
@@ -110,7 +110,7 @@ Public Class icon_form
 
         ' This must list the same hovered flags as the click handler. A new menu entry needs its
         ' flag added in both places.
-        If menu_form.user_hovered = False And menu_form.doc_hovered = False And menu_form.kepek_hovered = False And _
+        If menu_form.user_hovered = False And menu_form.doc_hovered = False And menu_form.pictures_hovered = False And _
             menu_form.music_hovered = False And menu_form.games_hovered = False And menu_form.rec_hovered = False And _
             menu_form.comp_hovered = False And menu_form.net_hovered = False And menu_form.connect_hovered = False And _
             menu_form.ctrl_hovered = False And menu_form.printers_hovered = False And menu_form.help_hovered = False And _
@@ -140,7 +140,7 @@ Public Class icon_form
                 e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
             End Using
         End If
-        If menu_form.kepek_hovered = True Then
+        If menu_form.pictures_hovered = True Then
             Using skinimg As Image = Image.FromFile(menu_form.skinpath & "\my_pictures.png")
                 e.Graphics.DrawImage(skinimg, 0, 0, Me.Width, Me.Height)
             End Using

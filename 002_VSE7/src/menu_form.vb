@@ -15,8 +15,8 @@ Public Class menu_form
 #Region "Declarations"
     Dim username As String = Environment.UserName
     Dim f As CSharpFilters.BitmapFilter
-    Private userrect As New Rectangle(265, 52, 135, 34), docrect As New Rectangle(265, 85, 135, 34), keprect As New Rectangle(265, 119, 135, 34), musicrect As New Rectangle(265, 151, 135, 34), gamesrect As New Rectangle(265, 184, 135, 34), recitems As New Rectangle(265, 225, 135, 34), comprect As New Rectangle(265, 258, 135, 34), netrect As New Rectangle(265, 291, 135, 34), connectrect As New Rectangle(265, 324, 135, 34), ctrlrect As New Rectangle(265, 372, 135, 34), printersrect As New Rectangle(265, 405, 135, 34), helprect As New Rectangle(265, 440, 135, 34), runrect As New Rectangle(265, 472, 135, 34)
-    Public user_hovered, doc_hovered, kepek_hovered, music_hovered, games_hovered, rec_hovered, comp_hovered, net_hovered, connect_hovered, ctrl_hovered, printers_hovered, help_hovered, run_hovered As Boolean
+    Private userrect As New Rectangle(265, 52, 135, 34), docrect As New Rectangle(265, 85, 135, 34), picturesrect As New Rectangle(265, 119, 135, 34), musicrect As New Rectangle(265, 151, 135, 34), gamesrect As New Rectangle(265, 184, 135, 34), recitems As New Rectangle(265, 225, 135, 34), comprect As New Rectangle(265, 258, 135, 34), netrect As New Rectangle(265, 291, 135, 34), connectrect As New Rectangle(265, 324, 135, 34), ctrlrect As New Rectangle(265, 372, 135, 34), printersrect As New Rectangle(265, 405, 135, 34), helprect As New Rectangle(265, 440, 135, 34), runrect As New Rectangle(265, 472, 135, 34)
+    Public user_hovered, doc_hovered, pictures_hovered, music_hovered, games_hovered, rec_hovered, comp_hovered, net_hovered, connect_hovered, ctrl_hovered, printers_hovered, help_hovered, run_hovered As Boolean
     Public AllProgPath As String = My.Application.Info.DirectoryPath & "\All Programs"
     Private sh_hovered, lock_hovered, arrow_hovered As Boolean
     Dim shrect As New Rectangle(265, 513, 54, 26), lockrect As New Rectangle(319, 513, 54, 26), arrowrect As New Rectangle(372, 513, 24, 26)
@@ -191,8 +191,8 @@ Public Class menu_form
         Me.Invalidate(userrect)
         doc_hovered = False
         Me.Invalidate(docrect)
-        kepek_hovered = False
-        Me.Invalidate(keprect)
+        pictures_hovered = False
+        Me.Invalidate(picturesrect)
         music_hovered = False
         Me.Invalidate(musicrect)
         games_hovered = False
@@ -650,12 +650,12 @@ Public Class menu_form
             iconform.Invalidate()
         End If
         If e.X > 265 And e.X < 400 And e.Y > 119 And e.Y < 151 Then
-            kepek_hovered = True
-            Me.Invalidate(keprect)
+            pictures_hovered = True
+            Me.Invalidate(picturesrect)
             iconform.Invalidate()
         Else
-            kepek_hovered = False
-            Me.Invalidate(keprect)
+            pictures_hovered = False
+            Me.Invalidate(picturesrect)
             iconform.Invalidate()
         End If
         If e.X > 265 And e.X < 400 And e.Y > 151 And e.Y < 184 Then
@@ -830,7 +830,7 @@ Public Class menu_form
                 e.Graphics.DrawImage(skinimg, 265, 85, 135, 34)
             End Using
         End If
-        If kepek_hovered Then
+        If pictures_hovered Then
             Using skinimg As Image = Image.FromFile(skinpath & "\proghover.png")
                 e.Graphics.DrawImage(skinimg, 265, 119, 135, 34)
             End Using
@@ -1075,8 +1075,8 @@ Public Class menu_form
         Me.Invalidate(userrect)
         doc_hovered = False
         Me.Invalidate(docrect)
-        kepek_hovered = False
-        Me.Invalidate(keprect)
+        pictures_hovered = False
+        Me.Invalidate(picturesrect)
         music_hovered = False
         Me.Invalidate(musicrect)
         games_hovered = False
@@ -1293,8 +1293,8 @@ Public Class menu_form
         Me.Invalidate(userrect)
         doc_hovered = False
         Me.Invalidate(docrect)
-        kepek_hovered = False
-        Me.Invalidate(keprect)
+        pictures_hovered = False
+        Me.Invalidate(picturesrect)
         music_hovered = False
         Me.Invalidate(musicrect)
         games_hovered = False
@@ -1648,8 +1648,8 @@ Public Class menu_form
         Me.Invalidate(userrect)
         doc_hovered = False
         Me.Invalidate(docrect)
-        kepek_hovered = False
-        Me.Invalidate(keprect)
+        pictures_hovered = False
+        Me.Invalidate(picturesrect)
         music_hovered = False
         Me.Invalidate(musicrect)
         games_hovered = False

@@ -1733,8 +1733,8 @@ Public Class menu_form
         dcoll.Clear()
 
 
-        For Each foundFile1 As String In My.Computer.FileSystem.GetFiles(My.Computer.FileSystem.SpecialDirectories.MyDocuments, FileIO.SearchOption.SearchAllSubDirectories, "*" & TextBox1.Text & "*.*")
-            dcoll.Add(foundFile1)
+        For Each foundFile As String In My.Computer.FileSystem.GetFiles(My.Computer.FileSystem.SpecialDirectories.MyDocuments, FileIO.SearchOption.SearchAllSubDirectories, "*" & TextBox1.Text & "*.*")
+            dcoll.Add(foundFile)
         Next
         If dock_bg.CancellationPending Then
             e.Cancel = True
@@ -1827,8 +1827,8 @@ Public Class menu_form
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         favcoll.Clear()
 
-        For Each foundFile2 As String In My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), FileIO.SearchOption.SearchAllSubDirectories, "*" & TextBox1.Text & "*.*")
-            favcoll.Add(foundFile2)
+        For Each foundFile As String In My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), FileIO.SearchOption.SearchAllSubDirectories, "*" & TextBox1.Text & "*.*")
+            favcoll.Add(foundFile)
         Next
         If BackgroundWorker1.CancellationPending Then
             e.Cancel = True

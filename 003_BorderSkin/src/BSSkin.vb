@@ -27,7 +27,7 @@ Public Class BSSkin
     Public CloseBtn As SkinBtn
     Public Close2Btn As SkinBtn
     Public NavigateBack As SkinBtn
-    Public NavigateForeward As SkinBtn
+    Public NavigateForward As SkinBtn
     Public ThemeFile As IniFile
     Public Icon As SkinIcon
     Public Font As SkinFont
@@ -106,7 +106,7 @@ Public Class BSSkin
         ' HitTest, DrawButtons and DrawHover use the same name test before touching them.
         If Name = "Aero Explorer" Then
             NavigateBack = New SkinBtn(System.IO.Path.Combine(SkinPath, "NavigateBack-Button.png"), ThemeFile)
-            NavigateForeward = New SkinBtn(System.IO.Path.Combine(SkinPath, "NavigateFore-Button.png"), ThemeFile)
+            NavigateForward = New SkinBtn(System.IO.Path.Combine(SkinPath, "NavigateFore-Button.png"), ThemeFile)
         End If
         If Help = True Then HelpBtn = New SkinBtn(System.IO.Path.Combine(SkinPath, "Help-Button.png"), ThemeFile)
         If Close2 = True Then Close2Btn = New SkinBtn(System.IO.Path.Combine(SkinPath, "Close2-Button.png"), ThemeFile)
@@ -209,7 +209,7 @@ Public Class BSSkin
            MousePos.Y >= Icon.Y(Maximized) And MousePos.Y <= Icon.Y(Maximized) + Icon.Height Then Return Globals.BtnTest.Icon
         If Name = "Aero Explorer" Then
             If NavigateBack.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.NavBack
-            If NavigateForeward.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.NavFore
+            If NavigateForward.IsHover(MousePos, Block, Maximized) Then Return Globals.BtnTest.NavFore
         End If
         Return Globals.BtnTest.TopBorder
     End Function
@@ -250,7 +250,7 @@ Public Class BSSkin
 
         If Name = "Aero Explorer" Then
             Me.Buffer.DrawButton(NavigateBack, State, BtnState.Normal, Block.Width, Maximized, 255)
-            Me.Buffer.DrawButton(NavigateForeward, State, BtnState.Normal, Block.Width, Maximized, 255)
+            Me.Buffer.DrawButton(NavigateForward, State, BtnState.Normal, Block.Width, Maximized, 255)
         End If
         DrawHover(State, Block.Size, Buttons, Maximized)
     End Sub
@@ -272,7 +272,7 @@ Public Class BSSkin
                 If (Buttons.MinBox Or Buttons.MaxBox Or Buttons.HelpBox) = True Then Btn = CloseBtn
                 If (Not (Buttons.MinBox Or Buttons.MaxBox Or Buttons.HelpBox)) = True Then Btn = Close2Btn
             Case BtnTest.NavBack : Btn = NavigateBack
-            Case BtnTest.NavFore : Btn = NavigateForeward
+            Case BtnTest.NavFore : Btn = NavigateForward
             Case BtnTest.TopBorder : Btn = Nothing
         End Select
 

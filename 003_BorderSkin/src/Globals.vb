@@ -27,7 +27,7 @@ Public Module Globals
     ''' Defaults to "Left". Matching ignores case because of Option Compare Text. A value outside
     ''' the three names leaves Ret at 0, which is no Alignment member.
     ''' </summary>
-    Public Function GetPostion(ByVal ThemeFile As IniFile, ByVal Section As String) As Alignment
+    Public Function GetPosition(ByVal ThemeFile As IniFile, ByVal Section As String) As Alignment
         Dim Ret As Alignment
         Select Case ThemeFile.GetString(Section, "Position", "Left")
             Case "Left" : Ret = Alignment.Left

@@ -8,7 +8,7 @@ Public Class SkinItem
         Pos.Y = ThemeFile.GetInteger(Section, "PosY", 0)
         MaxPos.X = ThemeFile.GetInteger(Section, "MaximizedPosX", 0)
         MaxPos.Y = ThemeFile.GetInteger(Section, "MaximizedPosY", 0)
-        Align = Globals.GetPostion(ThemeFile, Section)
+        Align = Globals.GetPosition(ThemeFile, Section)
     End Sub
     ''' <summary>
     ''' Left measures PosX from the left edge, Right measures it from the right edge, and Center

@@ -65,7 +65,7 @@ Public Class SkinLayoutTests
         Assert.Equal(New Size(skin.LeftImg.Width, Screen.PrimaryScreen.Bounds.Height), skin.Buffer.HBuffer.MainImg.Size)
         Assert.NotNull(skin.Buffer.VBuffer.DCGraphics)
         Assert.NotNull(skin.NavigateBack)
-        Assert.NotNull(skin.NavigateForeward)
+        Assert.NotNull(skin.NavigateForward)
         Assert.Same(skin.CloseBtn, skin.Close2Btn)
     End Sub
 
@@ -93,9 +93,9 @@ Public Class SkinLayoutTests
                                      "[CAPTION]", "HorizontalAlignment=Right", "VerticalAlignment=Top",
                                      "[WindowRect]", "Left=3", "Top=4", "Right=5", "Bottom=6",
                                      "[ODD]", "Position=Middle", "3State=True", "HorizontalAlignment=Middle")
-        Assert.Equal(Alignment.Center, GetPostion(ini, "MAX-BUTTON"))
-        Assert.Equal(Alignment.Left, GetPostion(ini, "MISSING"))
-        Assert.Equal(0, CInt(GetPostion(ini, "ODD")))
+        Assert.Equal(Alignment.Center, GetPosition(ini, "MAX-BUTTON"))
+        Assert.Equal(Alignment.Left, GetPosition(ini, "MISSING"))
+        Assert.Equal(0, CInt(GetPosition(ini, "ODD")))
 
         Assert.Equal(StringAlignment.Far, GetFontAlign(ini, "CAPTION", "HorizontalAlignment"))
         Assert.Equal(StringAlignment.Near, GetFontAlign(ini, "CAPTION", "VerticalAlignment"))
